@@ -1,0 +1,9 @@
+namespace Lanterex
+{
+    /// <summary>
+    /// Provides specific crud methods for the <see cref="AreaGeografica"/> entity
+    /// </summary>
+    public class AreaGeograficaService: CompanyServiceBase<AreaGeografica>
+    {
+    }
+}

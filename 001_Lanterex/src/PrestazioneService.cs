@@ -1,0 +1,9 @@
+namespace Lanterex
+{
+    /// <summary>
+    /// Service-item service using only base operations.
+    /// </summary>
+    public class PrestazioneService : CompanyServiceBase<Prestazione>
+    {
+    }
+}

@@ -1,0 +1,9 @@
+namespace Lanterex
+{
+    /// <summary>
+    /// Producer service using only base operations.
+    /// </summary>
+    public class ProduttoreService : CompanyServiceBase<Produttore>
+    {
+    }
+}

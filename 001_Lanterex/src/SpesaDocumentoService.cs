@@ -1,0 +1,6 @@
+namespace Lanterex
+{
+    public class SpesaDocumentoService : CompanyServiceBase<SpesaDocumento>
+    {
+    }
+}

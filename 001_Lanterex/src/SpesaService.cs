@@ -1,0 +1,6 @@
+namespace Lanterex
+{
+    public class SpesaService : CompanyServiceBase<Spesa>
+    {
+    }
+}
