@@ -172,7 +172,7 @@ namespace Lanterex
             // filled from the result list by position.
             if (result.RiepiloghiIva?.Count >= 1)
             {
-                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[1];
+                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[0];
                 documento.Iva1ImponibileLordo = riepilogo.ImponibileLordo;
                 documento.Iva1Imposta = riepilogo.Imposta;
                 documento.Iva1Imponibile = riepilogo.Imponibile;
@@ -181,7 +181,7 @@ namespace Lanterex
 
             if (result.RiepiloghiIva?.Count >= 2)
             {
-                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[2];
+                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[1];
                 documento.Iva2ImponibileLordo = riepilogo.ImponibileLordo;
                 documento.Iva2Imposta = riepilogo.Imposta;
                 documento.Iva2Imponibile = riepilogo.Imponibile;
@@ -190,7 +190,7 @@ namespace Lanterex
 
             if (result.RiepiloghiIva?.Count >= 3)
             {
-                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[3];
+                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[2];
                 documento.Iva3ImponibileLordo = riepilogo.ImponibileLordo;
                 documento.Iva3Imposta = riepilogo.Imposta;
                 documento.Iva3Imponibile = riepilogo.Imponibile;
@@ -199,7 +199,7 @@ namespace Lanterex
 
             if (result.RiepiloghiIva?.Count >= 4)
             {
-                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[4];
+                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[3];
                 documento.Iva4ImponibileLordo = riepilogo.ImponibileLordo;
                 documento.Iva4Imposta = riepilogo.Imposta;
                 documento.Iva4Imponibile = riepilogo.Imponibile;

@@ -18,15 +18,16 @@ namespace Lanterex
 
         protected override ValidationResult IsValid(object value, ValidationContext validationContext)
         {
-            if (IsValid(value))
+            // The attribute sits on ConfirmPassword, so the object being validated is compared.
+            if (IsValid(validationContext.ObjectInstance))
                 return ValidationResult.Success;
             else
                 return new ValidationResult(GetErrorMessage(), _fields);
         }
 
         /// <summary>
-        /// Apply this to an AccountConfirmPassword object; any other type throws on the cast, and
-        /// so does null.
+        /// Takes the AccountConfirmPassword object; any other type throws on the cast, and so does
+        /// null.
         /// </summary>
         public override bool IsValid(object value)
         {

@@ -28,15 +28,18 @@ namespace Lanterex
         }
 
         public static async Task<HttpResponseMessage> PerformHeadRequest(Uri uri,
-            TokenAuthentication tokenAuthentication, bool refresh)
+            TokenAuthentication tokenAuthentication, bool refresh = false, bool treatAsFile = false)
         {
-            return await ResolveGetter(uri, tokenAuthentication, refresh, true)();
+            return await ResolveGetter(uri, tokenAuthentication, refresh || treatAsFile, true)();
         }
 
+        /// <summary>
+        /// A file (treatAsFile) is always fetched again, as with refresh.
+        /// </summary>
         public static async Task<HttpResponseMessage> PerformGetRequest(Uri uri,
-            TokenAuthentication tokenAuthentication, bool refresh)
+            TokenAuthentication tokenAuthentication, bool refresh = false, bool treatAsFile = false)
         {
-            return await ResolveGetter(uri, tokenAuthentication, refresh)();
+            return await ResolveGetter(uri, tokenAuthentication, refresh || treatAsFile)();
         }
 
         private static Func<Task<HttpResponseMessage>> ResolveGetter(Uri uri,

@@ -12,7 +12,7 @@ namespace Lanterex
     /// </summary>
     public static class ResponseHelpers
     {
-        public static async Task<(Response<T>, string)> PrepareResponse<T>(HttpResponseMessage httpResponseMessage)
+        public static async Task<(Response<T> Response, string Token)> PrepareResponse<T>(HttpResponseMessage httpResponseMessage)
         {
             var response = new Response<T>
             {

@@ -125,7 +125,7 @@ namespace Lanterex
             }
         }
 
-        public static async Task<HttpResponseMessage> Post(Uri uri, object entity, IAuthentication authentication)
+        public static async Task<HttpResponseMessage> Post(Uri uri, object entity, IAuthentication authentication = null)
         {
             if (uri == null) throw new ArgumentNullException(nameof(uri));
             if (entity == null) throw new ArgumentNullException(nameof(entity));

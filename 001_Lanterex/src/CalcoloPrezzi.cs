@@ -1,0 +1,10 @@
+namespace Lanterex
+{
+    public enum CalcoloPrezzi
+    {
+        CostoMedioPerArticolo,
+        CostoMedioPerListino,
+        CostoUltimoPerArticolo,
+        CostoUltimoPerListino
+    }
+}

@@ -1,0 +1,9 @@
+namespace Lanterex
+{
+    public enum CalcoloPrimaRata
+    {
+        IvaInclusa,
+        SoloIva,
+        SpeseIncluse
+    }
+}

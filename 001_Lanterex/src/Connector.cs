@@ -1,0 +1,9 @@
+namespace Lanterex
+{
+    public enum Connector
+    {
+        None,
+        And,
+        Or
+    }
+}

@@ -1,0 +1,9 @@
+namespace Lanterex
+{
+    public enum DecorrenzaPrimaRata
+    {
+        DataDocumento,
+        DataIndicata,
+        FineMese
+    }
+}

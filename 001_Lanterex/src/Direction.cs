@@ -1,0 +1,8 @@
+namespace Lanterex
+{
+    public enum Direction
+    {
+        Ascending,
+        Descending
+    }
+}

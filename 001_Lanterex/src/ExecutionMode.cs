@@ -1,0 +1,9 @@
+namespace Lanterex
+{
+    public enum ExecutionMode
+    {
+        Local,
+        Test,
+        Production
+    }
+}

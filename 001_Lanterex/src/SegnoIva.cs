@@ -1,0 +1,6 @@
+namespace Lanterex
+{
+    public enum SegnoIva
+    {
+    }
+}

@@ -1,0 +1,13 @@
+namespace Lanterex
+{
+    public enum StatoDocumento
+    {
+        OrdineAnnullato,
+        OrdineParzialmenteEvaso,
+        OrdineEvaso,
+        PreventivoChiuso,
+        ResoAccreditato,
+        DdtNonFatturare,
+        FatturaAccontoScontataInFattura
+    }
+}

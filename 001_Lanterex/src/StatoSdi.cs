@@ -1,0 +1,17 @@
+namespace Lanterex
+{
+    public enum StatoSdi
+    {
+        DocumentoPresoInCarico,
+        DocumentoInviato,
+        ServizioNonDisponibile,
+        UtenteNonAbilitato,
+        DocumentoConsegnato,
+        DocumentoNonConsegnato,
+        DocumentoScartato,
+        DocumentoAccettatoDalDestinatario,
+        DocumentoRifiutatoDalDestinatario,
+        DocumentoConImpossibilitàDiRecapito,
+        DecorrenzaTermini
+    }
+}

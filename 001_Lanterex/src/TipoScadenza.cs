@@ -1,0 +1,10 @@
+namespace Lanterex
+{
+    public enum TipoScadenza
+    {
+        IncassoCliente,
+        IncassoFornitore,
+        PagamentoCliente,
+        PagamentoFornitore
+    }
+}

@@ -1,0 +1,7 @@
+namespace Lanterex
+{
+    public enum TipologiaRisorsaFinanziaria
+    {
+        CartaCredito
+    }
+}
