@@ -1,0 +1,44 @@
+using System.Security.Cryptography;
+using System.Text;
+using Xunit;
+
+namespace Lanterex.Tests;
+
+public class UtilsTests
+{
+    [Fact]
+    public void Bank_coordinates_from_an_iban()
+    {
+        Assert.Equal(("05428", "11101", "000000123456", "X"), BankCoordinates.FromIban("it60x0542811101000000123456"));
+        Assert.Throws<InvalidOperationException>(() => BankCoordinates.FromIban("DE89370400440532013000"));
+        Assert.Throws<ArgumentException>(() => BankCoordinates.FromIban("IT61X0542811101000000123456"));
+    }
+
+    static string Sign(string json, DateTime when, string secret, string version = "v2")
+    {
+        var ts = new DateTimeOffset(when).ToUnixTimeSeconds().ToString();
+        var hash = HMACSHA256.HashData(Encoding.ASCII.GetBytes(secret), Encoding.ASCII.GetBytes(ts + "." + json));
+        return $"t={ts},{version}={Convert.ToHexString(hash).ToLower()}";
+    }
+
+    [Fact]
+    public void Construct_event_checks_the_signature_and_reads_the_object()
+    {
+        var json = """{"Id":7,"Type":"Articolo.created","ApiVersion":"2","Object":{"Id":3,"Codice":"A1","Nome":"Vite"}}""";
+
+        var evento = Utils.ConstructEvent(json, Sign(json, DateTime.UtcNow, "segreto"), "segreto");
+        Assert.Equal("Articolo.created", evento.Type);
+        Assert.Equal("A1", Assert.IsType<Articolo>(evento.Object).Codice);
+
+        Assert.Throws<ApplicationException>(() => Utils.ConstructEvent(json, Sign(json, DateTime.UtcNow, "altro"), "segreto"));
+        Assert.Throws<ApplicationException>(() => Utils.ConstructEvent(json, Sign(json, DateTime.UtcNow.AddMinutes(-6), "segreto"), "segreto"));
+        Assert.Throws<ApplicationException>(() => Utils.ConstructEvent(json, Sign(json, DateTime.UtcNow, "segreto", "v1"), "segreto"));
+    }
+
+    [Fact]
+    public void Conto_raw_to_conto()
+    {
+        Assert.Equal("1.20.333", Utils.ContoRawToConto("    1   20  333"));
+        Assert.Null(Utils.ContoRawToConto(null));
+    }
+}
