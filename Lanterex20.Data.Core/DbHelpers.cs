@@ -1,0 +1,26 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+
+namespace Lanterex20.Data.Core
+{
+    public static class DbHelpers
+    {
+        /// <summary>
+        /// The DbType that binds a DataColumn's value, indexed by the TypeCode of its DataType.
+        /// </summary>
+        public static readonly Dictionary<TypeCode, DbType> DbTypes = new Dictionary<TypeCode, DbType>
+        {
+            { TypeCode.Boolean, DbType.Boolean },
+            { TypeCode.Byte, DbType.Byte },
+            { TypeCode.Int16, DbType.Int16 },
+            { TypeCode.Int32, DbType.Int32 },
+            { TypeCode.Int64, DbType.Int64 },
+            { TypeCode.Single, DbType.Single },
+            { TypeCode.Double, DbType.Double },
+            { TypeCode.Decimal, DbType.Decimal },
+            { TypeCode.DateTime, DbType.DateTime },
+            { TypeCode.String, DbType.String },
+        };
+    }
+}
