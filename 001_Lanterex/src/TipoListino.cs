@@ -2,5 +2,7 @@ namespace Lanterex
 {
     public enum TipoListino
     {
+        Vendita,
+        Acquisto
     }
 }
