@@ -2,5 +2,6 @@ namespace Lanterex
 {
     public enum StyleSheet
     {
+        Standard
     }
 }

@@ -17,6 +17,8 @@ public static class CustomerApi
             if (Global.TryGetValue(type, out var readOnly)) Crud.Map(customer, endpoint, type, db, readOnly);
             else if (typeof(IEntity).IsAssignableFrom(type) && type != typeof(Account)) Crud.Map(company, endpoint, type, db);
         }
+        ComputeApi.Map(company, db);
+        FatturaXml.Map(company, db);
         company.MapGet("tabelle/{name}", (HttpContext c, string name) =>
         {
             Crud.Company(c, db);

@@ -24,8 +24,16 @@ public sealed class Db
         CustomerUrl = customerUrl;
         Save(0, new DataBase { Name = "demo", Description = "Database of the stand-in", Active = true, CustomerServerId = 1 });
         Save(0, new Account { DataBaseId = 1, UserName = StandIn.UserName, Password = StandIn.Password, EMail = "demo.user@localhost", Role = AccountRoles.Admin, NomeCognome = "Utente demo" });
-        var azienda = (Azienda)Save(0, new Azienda { Nome = "Azienda demo" });
-        Save(azienda.Id, new Preferenze { RagioneSociale1 = azienda.Nome, DecimaliPrezzoUnitario = 2 });
+        // Two companies, so that an e-invoice sent through the SdI play has someone to receive it.
+        foreach (var (nome, vat, sede, code) in new[]
+        {
+            ("Azienda demo", "11111111115", new SedeLegale { Indirizzo = "Via Roma 1", Cap = "00100", Località = "Roma", Provincia = "RM" }, "AAAAAA1"),
+            ("Fornitore demo", "22222222220", new SedeLegale { Indirizzo = "Via Milano 2", Cap = "20100", Località = "Milano", Provincia = "MI" }, "BBBBBB2")
+        })
+        {
+            var azienda = (Azienda)Save(0, new Azienda { Nome = nome });
+            Save(azienda.Id, new Preferenze { RagioneSociale1 = nome, PartitaIva = vat, SedeLegale = sede, CodiceDestinatario = code, DecimaliPrezzoUnitario = 2 });
+        }
     }
 
     public SortedDictionary<int, IEntity> Set(int company, Type type)

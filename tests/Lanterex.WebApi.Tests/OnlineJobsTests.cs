@@ -82,7 +82,7 @@ public class OnlineJobsTests
     public async Task CompaniesEventsWebHooks()
     {
         var companies = await new AziendaService().List();
-        Assert.Equal("Azienda demo", Assert.Single(companies.Result).Nome);
+        Assert.Equal(new[] { "Azienda demo", "Fornitore demo" }, companies.Result.Select(a => a.Nome));
         Assert.Equal("Azienda demo", (await new AziendaService().Get(companies.Result[0].Id)).Result.Nome);
 
         var added = (await new AnagraficaService().Add(NewAnagrafica("Evento S.r.l."))).Result;
