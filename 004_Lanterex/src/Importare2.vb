@@ -37,9 +37,11 @@ Public Class Importare2
         ' No selected value means the typed name matches no list, so a new list is created with
         ' that name.
         If (cboListino.SelectedValue Is Nothing) Then
+            ' The typed name is read first: AddNew moves the bound combo onto the new, unnamed row.
+            Dim nome = cboListino.Text
             listino = listini.AddNew()
             listino.BeginEdit()
-            listino("Nome") = cboListino.Text
+            listino("Nome") = nome
             If (listino("IdValuta") Is DBNull.Value) Then
                 listino("DataCreazione") = Now.ToShortDateString()
                 listino("TipoListino") = Tipo.Vendita
