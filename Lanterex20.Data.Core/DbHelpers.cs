@@ -12,12 +12,7 @@ namespace Lanterex20.Data.Core
         public static readonly Dictionary<TypeCode, DbType> DbTypes = new Dictionary<TypeCode, DbType>
         {
             { TypeCode.Boolean, DbType.Boolean },
-            { TypeCode.Byte, DbType.Byte },
-            { TypeCode.Int16, DbType.Int16 },
             { TypeCode.Int32, DbType.Int32 },
-            { TypeCode.Int64, DbType.Int64 },
-            { TypeCode.Single, DbType.Single },
-            { TypeCode.Double, DbType.Double },
             { TypeCode.Decimal, DbType.Decimal },
             { TypeCode.DateTime, DbType.DateTime },
             { TypeCode.String, DbType.String },
