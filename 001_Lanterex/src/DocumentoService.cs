@@ -147,63 +147,65 @@ namespace Lanterex
 
             // Update Documento
             DocumentoComputeResult result = response.Result;
-            // The response result is read without checking IsSuccess, so a failed request reaches
-            // this point with whatever Result holds.
-            documento.TotaleMerce = result.TotaleMerce;
-            documento.TotaleMerceScontata = result.TotaleMerceScontata;
-            documento.TotaleImponibile = result.TotaleImponibile;
-            documento.TotaleSpeseEsenti = result.TotaleSpeseEsenti;
-            documento.TotaleSpeseNonEsenti = result.TotaleSpeseNonEsenti;
-            documento.TotaleSpese = result.TotaleSpese;
-            documento.TotaleRitenuta = result.TotaleRitenuta;
-            documento.TotaleCassaPrevidenziale = result.TotaleCassaPrevidenziale;
-            documento.EnasarcoImporto = result.EnasarcoImporto;
-            documento.TotaleEsente = result.TotaleEsente;
-            documento.TotaleImposta = result.TotaleImposta;
-            documento.TotaleSplitPayment = result.TotaleSplitPayment;
-            // The server reports the rounding allowance as TotaleAbbuoni; it is stored back in
-            // AbbuonoImporto.
-            documento.AbbuonoImporto = result.TotaleAbbuoni;
-            documento.TotaleDocumento = result.TotaleDocumento;
-            documento.BonusFiscaleImporto = result.BonusFiscaleImporto;
-            documento.NettoAPagare = result.NettoAPagare;
-
-            // The document holds at most four VAT summaries in fixed slots Iva1 to Iva4, each
-            // filled from the result list by position.
-            if (result.RiepiloghiIva?.Count >= 1)
+            // When the call fails, Result is null and the document is returned unchanged.
+            if (result != null)
             {
-                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[0];
-                documento.Iva1ImponibileLordo = riepilogo.ImponibileLordo;
-                documento.Iva1Imposta = riepilogo.Imposta;
-                documento.Iva1Imponibile = riepilogo.Imponibile;
-                documento.Iva1CausaleIvaId = riepilogo.CausaleIvaId;
-            }
+                documento.TotaleMerce = result.TotaleMerce;
+                documento.TotaleMerceScontata = result.TotaleMerceScontata;
+                documento.TotaleImponibile = result.TotaleImponibile;
+                documento.TotaleSpeseEsenti = result.TotaleSpeseEsenti;
+                documento.TotaleSpeseNonEsenti = result.TotaleSpeseNonEsenti;
+                documento.TotaleSpese = result.TotaleSpese;
+                documento.TotaleRitenuta = result.TotaleRitenuta;
+                documento.TotaleCassaPrevidenziale = result.TotaleCassaPrevidenziale;
+                documento.EnasarcoImporto = result.EnasarcoImporto;
+                documento.TotaleEsente = result.TotaleEsente;
+                documento.TotaleImposta = result.TotaleImposta;
+                documento.TotaleSplitPayment = result.TotaleSplitPayment;
+                // The server reports the rounding allowance as TotaleAbbuoni; it is stored back in
+                // AbbuonoImporto.
+                documento.AbbuonoImporto = result.TotaleAbbuoni;
+                documento.TotaleDocumento = result.TotaleDocumento;
+                documento.BonusFiscaleImporto = result.BonusFiscaleImporto;
+                documento.NettoAPagare = result.NettoAPagare;
 
-            if (result.RiepiloghiIva?.Count >= 2)
-            {
-                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[1];
-                documento.Iva2ImponibileLordo = riepilogo.ImponibileLordo;
-                documento.Iva2Imposta = riepilogo.Imposta;
-                documento.Iva2Imponibile = riepilogo.Imponibile;
-                documento.Iva2CausaleIvaId = riepilogo.CausaleIvaId;
-            }
+                // The document holds at most four VAT summaries in fixed slots Iva1 to Iva4, each
+                // filled from the result list by position.
+                if (result.RiepiloghiIva?.Count >= 1)
+                {
+                    DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[0];
+                    documento.Iva1ImponibileLordo = riepilogo.ImponibileLordo;
+                    documento.Iva1Imposta = riepilogo.Imposta;
+                    documento.Iva1Imponibile = riepilogo.Imponibile;
+                    documento.Iva1CausaleIvaId = riepilogo.CausaleIvaId;
+                }
 
-            if (result.RiepiloghiIva?.Count >= 3)
-            {
-                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[2];
-                documento.Iva3ImponibileLordo = riepilogo.ImponibileLordo;
-                documento.Iva3Imposta = riepilogo.Imposta;
-                documento.Iva3Imponibile = riepilogo.Imponibile;
-                documento.Iva3CausaleIvaId = riepilogo.CausaleIvaId;
-            }
+                if (result.RiepiloghiIva?.Count >= 2)
+                {
+                    DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[1];
+                    documento.Iva2ImponibileLordo = riepilogo.ImponibileLordo;
+                    documento.Iva2Imposta = riepilogo.Imposta;
+                    documento.Iva2Imponibile = riepilogo.Imponibile;
+                    documento.Iva2CausaleIvaId = riepilogo.CausaleIvaId;
+                }
 
-            if (result.RiepiloghiIva?.Count >= 4)
-            {
-                DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[3];
-                documento.Iva4ImponibileLordo = riepilogo.ImponibileLordo;
-                documento.Iva4Imposta = riepilogo.Imposta;
-                documento.Iva4Imponibile = riepilogo.Imponibile;
-                documento.Iva4CausaleIvaId = riepilogo.CausaleIvaId;
+                if (result.RiepiloghiIva?.Count >= 3)
+                {
+                    DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[2];
+                    documento.Iva3ImponibileLordo = riepilogo.ImponibileLordo;
+                    documento.Iva3Imposta = riepilogo.Imposta;
+                    documento.Iva3Imponibile = riepilogo.Imponibile;
+                    documento.Iva3CausaleIvaId = riepilogo.CausaleIvaId;
+                }
+
+                if (result.RiepiloghiIva?.Count >= 4)
+                {
+                    DocumentoComputeResultRiepilogoIva riepilogo = result.RiepiloghiIva[3];
+                    documento.Iva4ImponibileLordo = riepilogo.ImponibileLordo;
+                    documento.Iva4Imposta = riepilogo.Imposta;
+                    documento.Iva4Imponibile = riepilogo.Imponibile;
+                    documento.Iva4CausaleIvaId = riepilogo.CausaleIvaId;
+                }
             }
 
             // The transport details, errors and rate-limit values of the compute call are carried

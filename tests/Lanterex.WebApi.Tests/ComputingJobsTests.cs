@@ -46,6 +46,7 @@ public class ComputingJobsTests
         var documento = new Documento { ScontoPercentuale = 10, Righe = new() { new() { Importo = 100, CausaleIvaId = iva22 }, new() { Importo = 50, CausaleIvaId = iva0 } } };
         await service.Compute(documento);
         Assert.Equal((90m, 19.8m, iva22, 45m, iva0), (documento.Iva1Imponibile, documento.Iva1Imposta, documento.Iva1CausaleIvaId, documento.Iva2Imponibile, documento.Iva2CausaleIvaId));
+        Assert.Equal(400, (await service.Compute(new Documento { Righe = new() { new() { Importo = 1, CausaleIvaId = 0 } } })).ProblemDetails.Status);
 
         var order = Invoice(1, iva22);
         order.TipoDocumento = TipoDocumento.OrdineCliente;
