@@ -2,6 +2,7 @@ namespace Lanterex
 {
     public enum StatoDocumento
     {
+        None,
         OrdineAnnullato,
         OrdineParzialmenteEvaso,
         OrdineEvaso,

@@ -12,6 +12,7 @@ public class LabelTests
         Assert.Equal("Impossibilità di recapito", StatoSdi.DocumentoConImpossibilitàDiRecapito.ToClearString());
         // Members and enums without a label show their name; null stays null.
         Assert.Equal("None", TipoDocumento.None.ToClearString());
+        Assert.Equal("None", new Documento().Stato.ToClearString());
         Assert.Equal("Ascending", Direction.Ascending.ToClearString());
         Assert.Null(((Enum)null!).ToClearString());
     }
