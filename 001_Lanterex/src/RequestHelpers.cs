@@ -28,9 +28,9 @@ namespace Lanterex
         }
 
         public static async Task<HttpResponseMessage> PerformHeadRequest(Uri uri,
-            TokenAuthentication tokenAuthentication, bool refresh = false, bool treatAsFile = false)
+            TokenAuthentication tokenAuthentication, bool refresh = false)
         {
-            return await ResolveGetter(uri, tokenAuthentication, refresh || treatAsFile, true)();
+            return await ResolveGetter(uri, tokenAuthentication, refresh, true)();
         }
 
         /// <summary>
