@@ -47,12 +47,12 @@ public static class Crud
     {
         var company = Company(c, db);
         var query = c.Request.Query;
-        IEnumerable<object> items = db.Set(company, type).Values;
+        IEnumerable<object> items = Query.Related(db, company, type, db.Set(company, type).Values, $"{query["filter"]},{query["order"]}");
         if (!string.IsNullOrEmpty(query["filter"])) items = items.Where(Query.Filter(type, query["filter"]));
         var all = Query.Order(items, type, query["order"]).ToList();
         var page = Page(all, query).Select(e =>
         {
-            var copy = Db.Clone((IEntity)e);
+            var copy = Db.Clone(db.Find(company, type, ((IEntity)e).Id));
             Query.Expand(db, company, copy, query["expand"].Select(x => x));
             return Db.Out(copy);
         }).ToList();
@@ -76,7 +76,7 @@ public static class Crud
         var company = Company(c, db);
         var selector = c.Request.Query["selector"].ToString();
         var path = Query.Path(type, selector.TrimStart('-'));
-        var values = db.Set(company, type).Values.Select(e => Query.Read(e, path)).Distinct().Select(v => new DistinctPropertyGroup { Key = v });
+        var values = Query.Related(db, company, type, db.Set(company, type).Values, selector).Select(e => Query.Read(e, path)).Distinct().Select(v => new DistinctPropertyGroup { Key = v });
         var sorted = Query.Order(values, typeof(DistinctPropertyGroup), selector.StartsWith('-') ? "-Key" : "Key");
         return StandIn.Ok(Page(sorted, c.Request.Query).ToList());
     }

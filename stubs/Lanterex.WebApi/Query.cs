@@ -144,6 +144,21 @@ public static class Query
     }
 
     /// <summary>
+    /// The entities as a filter, order or selector text reads them: where it names a property of a
+    /// related object (e.g. "Marca.Nome"), copies with that object filled in by Expand.
+    /// </summary>
+    public static IEnumerable<IEntity> Related(Db db, int company, Type type, IEnumerable<IEntity> entities, string text)
+    {
+        var names = type.GetProperties().Where(p => typeof(IEntity).IsAssignableFrom(p.PropertyType) && text.Contains(p.Name + ".", StringComparison.OrdinalIgnoreCase)).Select(p => p.Name).ToArray();
+        return names.Length == 0 ? entities : entities.Select(e =>
+        {
+            var copy = Db.Clone(e);
+            Expand(db, company, copy, names);
+            return copy;
+        });
+    }
+
+    /// <summary>
     /// Fills each named navigation property that is empty: a single entity through its "{Name}Id"
     /// property, a list through the "{Owner}Id" property of its items.
     /// </summary>

@@ -112,10 +112,11 @@ public class OnlineJobsTests
         var note = Guid.NewGuid().ToString();
         var dates = new[] { new DateTime(2024, 1, 10), new DateTime(2024, 6, 1), new DateTime(2024, 9, 30) };
         var names = new[] { "Alfa S.p.A.", "Beta S.r.l.", "Gamma snc" };
+        var areas = new[] { (await new AreaGeograficaService().Add(new AreaGeografica { Nome = "Sud" })).Result.Id, (await new AreaGeograficaService().Add(new AreaGeografica { Nome = "Nord" })).Result.Id, (int?)null };
         for (var i = 0; i < 3; i++)
         {
             var a = NewAnagrafica(names[i], note);
-            (a.DataInserimento, a.Codice) = (dates[i], i == 2 ? null : $"C{i}");
+            (a.DataInserimento, a.Codice, a.AreaGeograficaId) = (dates[i], i == 2 ? null : $"C{i}", areas[i]);
             Assert.True((await service.Add(a)).IsSuccess);
         }
 
@@ -144,6 +145,8 @@ public class OnlineJobsTests
             FilterUtils<Anagrafica>.NewFilter(a => a.Codice, Operator.EqualTo, null)
         }))));
         Assert.Equal(new[] { "Gamma snc", "Beta S.r.l." }, await Names(o => { o.AddSort(a => a.DataInserimento, Direction.Descending); o.Take = 2; }));
+        Assert.Equal(new[] { "Beta S.r.l." }, await Names(o => o.AddFilter(a => a.AreaGeografica.Nome, Operator.EqualTo, "Nord")));
+        Assert.Equal(new[] { "Gamma snc", "Beta S.r.l.", "Alfa S.p.A." }, await Names(o => o.AddSort("AreaGeografica.Nome")));
 
         var options = new ListOptions<Anagrafica> { Skip = 1, Take = 1 };
         options.AddFilter(a => a.Note, Operator.EqualTo, note);
@@ -154,6 +157,7 @@ public class OnlineJobsTests
 
         var distinct = await service.Distinct(new DistinctOptions { Selector = new OrderBy(nameof(Anagrafica.Codice), Direction.Descending) });
         Assert.Equal(new[] { "C1", "C0" }, distinct.Result.Where(g => g.Key is JsonElement { ValueKind: JsonValueKind.String }).Select(g => g.Key.ToString()).Take(2));
+        Assert.Equal(new[] { "Sud", "Nord" }, (await service.Distinct(new DistinctOptions { Selector = new OrderBy("AreaGeografica.Nome", Direction.Descending) })).Result.Take(2).Select(g => g.Key?.ToString()));
 
         var beta = (await service.List(options)).Result.Single();
         beta.PartitaIva = "01234567890";
