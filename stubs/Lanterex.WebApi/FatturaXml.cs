@@ -215,18 +215,20 @@ public static class FatturaXml
 
     private static XElement Opt(string name, string value) => string.IsNullOrEmpty(value) ? null : E(name, value);
 
-    private static XElement Sede(string indirizzo, string cap, string comune, string provincia) =>
-        E("Sede", E("Indirizzo", indirizzo), E("CAP", cap), E("Comune", comune), Opt("Provincia", provincia), E("Nazione", "IT"));
+    private static XElement Sede(string indirizzo, string cap, string comune, string provincia, string nazione = null) =>
+        E("Sede", E("Indirizzo", indirizzo), E("CAP", cap), E("Comune", comune), Opt("Provincia", provincia), E("Nazione", nazione ?? "IT"));
 
     /// <summary>
-    /// One file for the documents of one customer: the header from Preferenze (seller) and the
-    /// Anagrafica (buyer), one body a document. Errors name each required value that is missing.
+    /// One file for the documents of one customer: the header from Preferenze (seller), with the
+    /// values its FatturaElettronicaXmlTemplate gives where one is stored, and the Anagrafica
+    /// (buyer), one body a document. Errors name each required value that is missing.
     /// </summary>
     private static (string FileName, string Xml, List<string> Errors) Build(Db db, int company, List<Documento> docs)
     {
         var errors = new List<string>();
         void Need(string value, string what) { if (string.IsNullOrWhiteSpace(value)) errors.Add($"{what} mancante"); }
         var me = db.All<Preferenze>(company).FirstOrDefault() ?? new Preferenze();
+        var template = db.All<FatturaElettronicaXmlTemplate>(company).FirstOrDefault() ?? new FatturaElettronicaXmlTemplate();
         var buyer = db.Find<Anagrafica>(company, docs[0].AnagraficaId) ?? new Anagrafica();
         Need(me.PartitaIva, "Preferenze.PartitaIva");
         Need(me.RagioneSociale1, "Preferenze.RagioneSociale1");
@@ -265,12 +267,12 @@ public static class FatturaXml
 
         var xml = new XElement(P + "FatturaElettronica", new XAttribute("versione", "FPR12"), new XAttribute(XNamespace.Xmlns + "p", P),
             E("FatturaElettronicaHeader",
-                E("DatiTrasmissione", E("IdTrasmittente", E("IdPaese", "IT"), E("IdCodice", me.CodiceFiscale ?? Vat(me.PartitaIva))), E("ProgressivoInvio", progressivo),
+                E("DatiTrasmissione", E("IdTrasmittente", E("IdPaese", template.IdTrasmittenteIdPaese ?? "IT"), E("IdCodice", me.CodiceFiscale ?? Vat(me.PartitaIva))), E("ProgressivoInvio", progressivo),
                     E("FormatoTrasmissione", "FPR12"), E("CodiceDestinatario", buyer.CodiceDestinatario ?? "0000000"), buyer.CodiceDestinatario == null ? Opt("PECDestinatario", buyer.Pec) : null),
                 E("CedentePrestatore",
-                    E("DatiAnagrafici", E("IdFiscaleIVA", E("IdPaese", "IT"), E("IdCodice", Vat(me.PartitaIva))), Opt("CodiceFiscale", me.CodiceFiscale),
-                        E("Anagrafica", E("Denominazione", me.RagioneSociale1)), E("RegimeFiscale", "RF01")),
-                    Sede(me.SedeLegale?.Indirizzo, me.SedeLegale?.Cap, me.SedeLegale?.Località, me.SedeLegale?.Provincia)),
+                    E("DatiAnagrafici", E("IdFiscaleIVA", E("IdPaese", template.CedentePrestatoreIdPaese ?? "IT"), E("IdCodice", Vat(me.PartitaIva))), Opt("CodiceFiscale", me.CodiceFiscale),
+                        E("Anagrafica", E("Denominazione", me.RagioneSociale1)), E("RegimeFiscale", template.RegimeFiscale ?? "RF01")),
+                    Sede(me.SedeLegale?.Indirizzo, me.SedeLegale?.Cap, me.SedeLegale?.Località, me.SedeLegale?.Provincia, template.SedeNazione)),
                 E("CessionarioCommittente",
                     E("DatiAnagrafici", buyer.PartitaIva == null ? null : E("IdFiscaleIVA", E("IdPaese", "IT"), E("IdCodice", Vat(buyer.PartitaIva))), Opt("CodiceFiscale", buyer.CodiceFiscale),
                         E("Anagrafica", E("Denominazione", buyer.RagioneSociale1))),

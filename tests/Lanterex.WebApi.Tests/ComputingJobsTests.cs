@@ -122,6 +122,7 @@ public class ComputingJobsTests
         var doc = (await new DocumentoService().Add(invoice)).Result;
         var service = new FatturaElettronicaXmlService();
         var options = new FatturaElettronicaExportOptions { DocumentoId = new List<int> { doc.Id } };
+        await new FatturaElettronicaXmlTemplateService().Add(new FatturaElettronicaXmlTemplate { RegimeFiscale = "RF19" });
 
         var refused = (await service.XmlExport(options)).Result;
         Assert.False(refused.Valido);
@@ -134,6 +135,7 @@ public class ComputingJobsTests
 
         var xml = Encoding.UTF8.GetString((await service.GetAsXml(fileName)).Result);
         Assert.Contains("<ImportoTotaleDocumento>122.00</ImportoTotaleDocumento>", xml);
+        Assert.Contains("<RegimeFiscale>RF19</RegimeFiscale>", xml);
         var attachment = Assert.Single((await service.GetAttachments(fileName)).Result);
         Assert.Equal(("PDF!", "7"), (Encoding.UTF8.GetString(attachment.Allegato), attachment.NumeroDocumento));
         var html = Encoding.UTF8.GetString((await service.ApplyStyleSheet(new FatturaElettronicaXmlStyleSheetData { FileName = fileName, StyleSheet = StyleSheet.Standard })).Result);
