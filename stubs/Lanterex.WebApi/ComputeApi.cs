@@ -56,7 +56,10 @@ public static class ComputeApi
         var months = () => Enumerable.Range(1, 12).Select(m => new DateTime(DateTime.Today.Year, m, 1));
         company.MapGet("situazione/creditodebitomensile", (HttpContext c) =>
         {
-            var open = db.All<Scadenza>(Crud.Company(c, db)).Where(s => !s.PagataManualmente).ToList();
+            // The due dates stored on their own and those a document carries, each once (by its id, if it has one).
+            var cid = Crud.Company(c, db);
+            var open = db.All<Scadenza>(cid).Concat(db.All<Documento>(cid).SelectMany(d => d.Scadenze ?? new())).DistinctBy(s => s.Id == 0 ? s : (object)s.Id)
+                .Where(s => !s.PagataManualmente).ToList();
             decimal Sum(DateTime month, bool incasso) => open.Where(s => s.Data.Year == month.Year && s.Data.Month == month.Month &&
                 (s.TipoScadenza is TipoScadenza.IncassoCliente or TipoScadenza.IncassoFornitore) == incasso).Sum(s => s.ImportoDaPagare);
             return StandIn.Ok(months().Select(m => new CreditoDebitoMensile { Periodo = m, Credito = Sum(m, true), Debito = Sum(m, false), Saldo = Sum(m, true) - Sum(m, false) }).ToList());

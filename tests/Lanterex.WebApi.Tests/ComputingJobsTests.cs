@@ -94,22 +94,24 @@ public class ComputingJobsTests
         var service = new SituazioneService();
         var (fatturato, creditoDebito) = ((await service.FatturatoMensile(Supplier)).Result, (await service.CreditoDebitoMensile(Supplier)).Result);
         var year = DateTime.Today.Year;
+        var stored = new List<Scadenza>();
+        foreach (var (tipo, importo, pagata) in new[] { (TipoScadenza.IncassoCliente, 300m, false), (TipoScadenza.PagamentoFornitore, 120m, false), (TipoScadenza.IncassoCliente, 500m, true) })
+            stored.Add((await new ScadenzaService().Add(new Scadenza { TipoScadenza = tipo, Importo = importo, PagataManualmente = pagata, Data = new DateTime(year, 2, 10) }, Supplier)).Result);
         foreach (var (tipo, classe, imponibile) in new[] { (TipoDocumento.FatturaAccompagnatoria, ClasseDocumento.Clienti, 200m), (TipoDocumento.NotaCredito, ClasseDocumento.Clienti, 50m),
             (TipoDocumento.OrdineCliente, ClasseDocumento.Clienti, 999m), (TipoDocumento.FatturaAccompagnatoriaFornitore, ClasseDocumento.Fornitori, 999m) })
         {
             var d = Invoice(1, 1);
             (d.TipoDocumento, d.ClasseDocumento, d.TotaleImponibile, d.Data) = (tipo, classe, imponibile, new DateTime(year, 1, 15));
+            d.Scadenze = new() { new() { TipoScadenza = TipoScadenza.IncassoCliente, Importo = 10, Data = new DateTime(year, 2, 10) }, stored[0] };
             await new DocumentoService().Add(d, Supplier);
         }
-        foreach (var (tipo, importo, pagata) in new[] { (TipoScadenza.IncassoCliente, 300m, false), (TipoScadenza.PagamentoFornitore, 120m, false), (TipoScadenza.IncassoCliente, 500m, true) })
-            await new ScadenzaService().Add(new Scadenza { TipoScadenza = tipo, Importo = importo, PagataManualmente = pagata, Data = new DateTime(year, 2, 10) }, Supplier);
 
         var fatturatoAfter = (await service.FatturatoMensile(Supplier)).Result;
         var creditoDebitoAfter = (await service.CreditoDebitoMensile(Supplier)).Result;
         Assert.Equal(12, fatturatoAfter.Count);
         Assert.Equal(new DateTime(year, 1, 1), fatturatoAfter[0].Periodo);
         Assert.Equal(150m, fatturatoAfter[0].Importo - fatturato[0].Importo);
-        Assert.Equal((300m, 120m, 180m), (creditoDebitoAfter[1].Credito - creditoDebito[1].Credito, creditoDebitoAfter[1].Debito - creditoDebito[1].Debito, creditoDebitoAfter[1].Saldo - creditoDebito[1].Saldo));
+        Assert.Equal((340m, 120m, 220m), (creditoDebitoAfter[1].Credito - creditoDebito[1].Credito, creditoDebitoAfter[1].Debito - creditoDebito[1].Debito, creditoDebitoAfter[1].Saldo - creditoDebito[1].Saldo));
     }
 
     [Fact]
