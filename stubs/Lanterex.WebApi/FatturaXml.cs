@@ -28,6 +28,11 @@ public static class FatturaXml
     private static readonly List<SdiFile> Exchange = new();
 
     /// <summary>
+    /// The files each company received (by archive upload or SdI delivery), which import may take.
+    /// </summary>
+    private static readonly HashSet<(int Company, string FileName)> Received = new();
+
+    /// <summary>
     /// The e-invoice type code (TD01...) that the label of a document type starts with, if any.
     /// </summary>
     public static string Code(TipoDocumento tipo) => tipo.ToClearString() is { } label && label.StartsWith("TD") ? label[..4] : null;
@@ -58,7 +63,7 @@ public static class FatturaXml
         {
             var cid = Crud.Company(c, db);
             var options = await AdminApi.Read<FatturaElettronicaImportOptions>(c);
-            var pending = db.All<FatturaElettronicaXml>(cid).Where(x => !db.All<Documento>(cid).Any(d => d.XmlFileName == x.FileName)).ToList();
+            var pending = db.All<FatturaElettronicaXml>(cid).Where(x => Received.Contains((cid, x.FileName)) && !db.All<Documento>(cid).Any(d => d.XmlFileName == x.FileName)).ToList();
             return StandIn.Ok(ImportAll(c, db, cid, pending, _ => options));
         });
 
@@ -95,7 +100,7 @@ public static class FatturaXml
             foreach (var f in received)
             {
                 f.DeliveredTo.Add(cid);
-                Store(c, db, cid, f.FileName, f.Xml);
+                Store(c, db, cid, f.FileName, f.Xml, true);
                 var sent = db.Find<Documento>(f.Company, f.DocumentoId);
                 if (sent?.DatiSdi != null) (sent.DatiSdi.StatoSdi, sent.DatiSdi.DescrizioneStatoSdi, sent.DatiSdi.DataConsegnaSdi) = (StatoSdi.DocumentoConsegnato, StatoSdi.DocumentoConsegnato.ToClearString(), DateTime.Now);
             }
@@ -125,7 +130,7 @@ public static class FatturaXml
             foreach (var entry in zip.Entries.Where(e => e.Name.EndsWith(".xml", StringComparison.OrdinalIgnoreCase)))
             {
                 using var reader = new StreamReader(entry.Open());
-                names.Add(Store(c, db, cid, entry.Name, await reader.ReadToEndAsync()).FileName);
+                names.Add(Store(c, db, cid, entry.Name, await reader.ReadToEndAsync(), true).FileName);
             }
             return StandIn.Ok(names);
         });
@@ -174,10 +179,13 @@ public static class FatturaXml
         db.All<FatturaElettronicaXml>(company).FirstOrDefault(x => x.Id == id || x.FileName == fileName) ?? throw new ApiError(404, $"No XML '{fileName ?? id?.ToString()}'");
 
     /// <summary>
-    /// Stores an XML under its file name, replacing one of the same name.
+    /// Stores an XML under its file name, replacing one of the same name, as received or as the
+    /// company's own export.
     /// </summary>
-    private static FatturaElettronicaXml Store(HttpContext c, Db db, int company, string fileName, string xml)
+    private static FatturaElettronicaXml Store(HttpContext c, Db db, int company, string fileName, string xml, bool received = false)
     {
+        if (received) Received.Add((company, fileName));
+        else Received.Remove((company, fileName));
         var old = db.All<FatturaElettronicaXml>(company).FirstOrDefault(x => x.FileName == fileName);
         var stored = (FatturaElettronicaXml)db.Save(company, new FatturaElettronicaXml { Id = old?.Id ?? 0, FileName = fileName, Xml = xml });
         db.Record(c, company, stored, old == null ? Eventi.EventTypes.Create : Eventi.EventTypes.Update);

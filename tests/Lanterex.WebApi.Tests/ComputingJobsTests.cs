@@ -130,6 +130,7 @@ public class ComputingJobsTests
         Assert.False(refused.Valido);
         Assert.Null(refused.Xml);
         Assert.Contains(refused.Errori, e => e.Contains("SedeLegale.Indirizzo"));
+        await service.XmlExport(options, StandInFixture.With(s => s.ValidationOverride = true));
         var export = (await service.XmlExport(options, StandInFixture.With(s => s.ValidationOverride = true))).Result;
         Assert.NotNull(export.Errori);
         var fileName = export.FileName;
@@ -165,6 +166,7 @@ public class ComputingJobsTests
         finally { File.Delete(received); }
         var imported = (await service.XmlImport(new FatturaElettronicaImportOptions { IdentificativoSdi = "42" })).Result;
         Assert.True(imported.IsSuccess);
+        Assert.Single(imported.Messaggi, m => m.Contains("importato"));
         var supplierDoc = (await new DocumentoService().Get(imported.DocumentoId.Value)).Result;
         Assert.Equal((ClasseDocumento.Fornitori, TipoDocumento.FatturaAccompagnatoriaFornitore, "42", 122m), (supplierDoc.ClasseDocumento, supplierDoc.TipoDocumento, supplierDoc.DatiSdi.IdentificativoSdi, supplierDoc.TotaleDocumento));
         Assert.False((await service.XmlImport(new FatturaElettronicaImportOptions())).Result.IsSuccess);
