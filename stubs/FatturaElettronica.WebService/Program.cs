@@ -48,7 +48,7 @@ namespace FatturaElettronica.WebService
                 var since = request.GetTypedHeaders().IfModifiedSince;
                 lock (store)
                     return Json(new JsonArray(Records(endpoint).Values
-                        .Where(e => since == null || e.Modified > since)
+                        .Where(e => since == null || e.Modified.AddTicks(-(e.Modified.Ticks % TimeSpan.TicksPerSecond)) > since)
                         .Select(e => e.Record.DeepClone()).ToArray()));
             });
 

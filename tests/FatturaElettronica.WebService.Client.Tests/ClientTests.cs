@@ -45,9 +45,10 @@ namespace FatturaElettronica.WebService.Client.Tests
         [Fact]
         public async Task Download_gets_all_those_modified_since_and_one_by_id()
         {
+            await Task.Delay(1000 - DateTime.Now.Millisecond);
             await Upload("1/2025");
-            await Task.Delay(1100); // If-Modified-Since counts whole seconds
-            var since = DateTime.Now;
+            var since = DateTime.Now; // the second of 1/2025: If-Modified-Since counts whole seconds
+            await Task.Delay(1100);
             var later = (await Upload("2/2025"))[0];
 
             Assert.Equal(["1/2025", "2/2025"], (await client.Download<Fattura>()).Select(f => f.Numero));
