@@ -1,8 +1,8 @@
 namespace Lanterex20.Data.Core
 {
     /// <summary>
-    /// The tables a provider serves, one value a table, named as the table. Aziende and Licenze are
-    /// config tables; the others belong to the active company.
+    /// The tables a provider serves, one value a table, named as the table; Clienti serves the
+    /// Anagrafiche. Aziende and Licenze are config tables; the others belong to the active company.
     /// </summary>
     public enum DataKeys
     {

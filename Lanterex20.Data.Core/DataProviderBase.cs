@@ -118,14 +118,18 @@ namespace Lanterex20.Data.Core
         /// <summary>
         /// A view of the table, read from the database on first use together with the tables it
         /// hangs from and its child tables, then kept: edits made on it are saved by UpdateCompany.
+        /// Each call gets a view of its own, so a filter or sort set on one stays there.
         /// </summary>
         public DataView GetData(DataKeys key)
         {
-            var table = companyData.Tables[key.ToString()];
-            if (table == null) return ConfigDataSet.Tables[key.ToString()].DefaultView;
+            var table = companyData.Tables[TableName(key)];
+            if (table == null) return new DataView(ConfigDataSet.Tables[key.ToString()]);
             Load(table);
-            return table.DefaultView;
+            return new DataView(table);
         }
+
+        /// <summary>The table a key serves: Clienti are the Anagrafiche.</summary>
+        private static string TableName(DataKeys key) => (key == DataKeys.Clienti ? DataKeys.Anagrafiche : key).ToString();
 
         private void Load(DataTable table)
         {
@@ -154,7 +158,7 @@ namespace Lanterex20.Data.Core
         /// </summary>
         public void UpdateCompany(DataKeys key, bool alsoChildren)
         {
-            var table = companyData.Tables[key.ToString()];
+            var table = companyData.Tables[TableName(key)];
             if (table == null)
             {
                 UpdateConfig(key);

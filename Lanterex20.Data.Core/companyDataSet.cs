@@ -16,7 +16,6 @@ namespace Lanterex20.Data.Core
             AddTable(this, "Anagrafiche", "Id", "Id", "RagioneSociale1", "RagioneSociale2", "Indirizzo", "Località", "CAP", "Provincia",
                 "Email", "Telefono1", "Telefono2", "Fax", "Note", "NoteImportanti", "PartitaIVA", "CodiceFiscale",
                 "IsCliente:Boolean", "IsFornitore:Boolean", "IsAgente:Boolean", "IsVettore:Boolean", "TimeStamp:DateTime");
-            AddTable(this, "Clienti", "Id", "Id", "RagioneSociale1", "IsCliente:Boolean", "IsFornitore:Boolean", "IsAgente:Boolean", "IsVettore:Boolean", "TimeStamp:DateTime");
             AddTable(this, "Articoli", "Id", "Id", "Codice", "Nome", "DataInserimento:DateTime", "UMMovimenti", "UMInventario", "TimeStamp:DateTime");
             var listini = AddTable(this, "Listini", "Id", "Id", "Nome", "IdValuta:Int32", "DataCreazione:DateTime", "TipoListino:Int32", "CalcoloPrezzo:Int32", "TimeStamp:DateTime");
             var listiniArticoli = AddTable(this, "ListiniArticoli", "Id", "Id", "IdListino:Int32", "IdArticolo:Int32", "Prezzo:Decimal", "TimeStamp:DateTime");

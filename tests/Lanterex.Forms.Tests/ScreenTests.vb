@@ -156,8 +156,11 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
-    Public Sub DataBinding1ShowsTheClientiAndFiltersThemByTheTickBoxes()
-        Save(DataKeys.Clienti, {"RagioneSociale1", "Rossi", "IsCliente", True}, {"RagioneSociale1", "Bianchi", "IsFornitore", True})
+    Public Sub DataBinding1ShowsTheAnagraficheUnfilteredByAnotherScreenAndFiltersThemByTheTickBoxes()
+        Save(DataKeys.Anagrafiche, {"RagioneSociale1", "Rossi", "IsCliente", True}, {"RagioneSociale1", "Bianchi", "IsFornitore", True})
+        Dim consultare = Open(Of Consultare)()
+        Find(Of CheckBox)(consultare, "chkFornitori").Checked = False
+        Click(consultare, "Button1")
         Dim form = Open(Of DataBinding1)()
         Dim view = DirectCast(Find(Of DataGridView)(form, "DataGridView1").DataSource, DataView)
         Assert.Equal(2, view.Count)
