@@ -26,6 +26,10 @@ Public Class Importare2
 
     Private Sub btnImport_Click(sender As Object, e As EventArgs) Handles btnImport.Click
         Dim listini = DirectCast(cboListino.DataSource, DataView)
+        ' The combo's value and text are read first: the Sort below can reset the combo bound to
+        ' this view.
+        Dim idListino = cboListino.SelectedValue
+        Dim nome = cboListino.Text
 
         ' Sorting by Id lets Find locate the selected list by its SelectedValue.
         listini.Sort = "Id"
@@ -36,9 +40,7 @@ Public Class Importare2
         Dim listino As DataRowView
         ' No selected value means the typed name matches no list, so a new list is created with
         ' that name.
-        If (cboListino.SelectedValue Is Nothing) Then
-            ' The typed name is read first: AddNew moves the bound combo onto the new, unnamed row.
-            Dim nome = cboListino.Text
+        If (idListino Is Nothing) Then
             listino = listini.AddNew()
             listino.BeginEdit()
             listino("Nome") = nome
@@ -51,7 +53,7 @@ Public Class Importare2
             listino.EndEdit()
             numNuoviListini += 1
         Else
-            listino = listini(listini.Find(cboListino.SelectedValue))
+            listino = listini(listini.Find(idListino))
             numListiniAggiornati += 1
         End If
 

@@ -263,6 +263,13 @@ Public Class ScreenTests
         Click(again, "btnImport")
         Assert.EndsWith("0 prezzi aggiunti, 5 prezzi aggiornati. 0 listini aggiunti, 1 listini aggiornati.", Find(Of Label)(again, "lblStato").Text)
         Assert.Equal(0.12D, Saved(DataKeys.ListiniArticoli)(0)("Prezzo"))
+
+        Dim nuovo = Open(Of Importare2)()
+        ' Typing a name that no list has leaves the combo without a selection.
+        Find(Of ComboBox)(nuovo, "cboListino").SelectedIndex = -1
+        Find(Of ComboBox)(nuovo, "cboListino").Text = "Listino Nuovo"
+        Click(nuovo, "btnImport")
+        Assert.Equal({"Estate", "Listino Nuovo"}, Saved(DataKeys.Listini).Cast(Of DataRowView)().Select(Function(r) r("Nome")))
     End Sub
 
 End Class
