@@ -285,7 +285,7 @@ namespace Lanterex20.Data.Core
         /// <summary>
         /// Raised by the company adapters for each row written. A deleted row is noted for
         /// Cancellazioni; a new row whose Id another writer took gets the next free Id (its
-        /// children follow through their relation) and is written again.
+        /// children in every relation follow) and is written again.
         /// </summary>
         protected void OnRowUpdated(object sender, RowUpdatedEventArgs e)
         {
@@ -296,6 +296,7 @@ namespace Lanterex20.Data.Core
             }
             else if (e.StatementType == StatementType.Insert && e.Errors != null && IsConflict(e.Errors))
             {
+                var children = table.ChildRelations.Cast<DataRelation>().SelectMany(r => e.Row.GetChildRows(r), (r, child) => new { Column = r.ChildColumns[0], Row = child }).ToList();
                 while (true)
                 {
                     using (var command = InitializeCommand(e.Command.Connection, "SELECT MAX([Id]) FROM " + GetFullyQualifiedTableName(table.TableName, ActiveCompanyId)))
@@ -315,6 +316,7 @@ namespace Lanterex20.Data.Core
                     {
                     }
                 }
+                foreach (var child in children) child.Row[child.Column] = e.Row["Id"];
                 e.Row.AcceptChanges();
                 e.Status = UpdateStatus.SkipCurrentRow;
             }

@@ -16,14 +16,17 @@ namespace Lanterex20.Data.Core
             AddTable(this, "Anagrafiche", "Id", "Id", "RagioneSociale1", "RagioneSociale2", "Indirizzo", "Località", "CAP", "Provincia",
                 "Email", "Telefono1", "Telefono2", "Fax", "Note", "NoteImportanti", "PartitaIVA", "CodiceFiscale",
                 "IsCliente:Boolean", "IsFornitore:Boolean", "IsAgente:Boolean", "IsVettore:Boolean", "TimeStamp:DateTime");
-            AddTable(this, "Articoli", "Id", "Id", "Codice", "Nome", "DataInserimento:DateTime", "UMMovimenti", "UMInventario", "TimeStamp:DateTime");
+            var articoli = AddTable(this, "Articoli", "Id", "Id", "Codice", "Nome", "DataInserimento:DateTime", "UMMovimenti", "UMInventario", "TimeStamp:DateTime");
             var listini = AddTable(this, "Listini", "Id", "Id", "Nome", "IdValuta:Int32", "DataCreazione:DateTime", "TipoListino:Int32", "CalcoloPrezzo:Int32", "TimeStamp:DateTime");
             var listiniArticoli = AddTable(this, "ListiniArticoli", "Id", "Id", "IdListino:Int32", "IdArticolo:Int32", "Prezzo:Decimal", "TimeStamp:DateTime");
             AddTable(this, "ZoneGeografiche", "Id", "Id", "Nome", "TimeStamp:DateTime");
             AddTable(this, "Cancellazioni", null, "TableName", "IdRecord:Int32", "TimeStamp:DateTime");
             AddTable(this, "Accessi", "TableName", "TableName", "TimeStamp:DateTime");
-            // A new price list's Id may change when saved; its prices follow through the relation.
+            // A new price list's or article's Id may change when saved; its prices follow through the
+            // relation. The article's has no constraint: prices of an article deleted and saved alone
+            // stay in the database, and must not keep the table from loading.
             Relations.Add("FK_Listini_ListiniArticoli", listini.Columns["Id"], listiniArticoli.Columns["IdListino"]);
+            Relations.Add("FK_Articoli_ListiniArticoli", articoli.Columns["Id"], listiniArticoli.Columns["IdArticolo"], false);
         }
 
         /// <summary>

@@ -64,18 +64,22 @@ Public Class TurboDbDataProviderTests
     End Sub
 
     <Fact>
-    Public Sub ANewListWhoseIdWasTakenGetsTheNextFreeIdAndItsPricesFollow()
+    Public Sub ANewArticleOrListWhoseIdWasTakenGetsTheNextFreeIdAndItsPricesFollow()
         Dim id = MainForm.OpenData(folder).ActiveCompanyId
         Dim a = Provider(id), b = Provider(id)
-        Add(Add(a.GetData(DataKeys.Listini), "Nome", "A").CreateChildView("FK_Listini_ListiniArticoli"), "IdArticolo", 1, "Prezzo", 1D)
+        Dim articoloA = Add(a.GetData(DataKeys.Articoli), "Codice", "A")
+        Add(Add(a.GetData(DataKeys.Listini), "Nome", "A").CreateChildView("FK_Listini_ListiniArticoli"), "IdArticolo", articoloA("Id"), "Prezzo", 1D)
+        Dim articoloB = Add(b.GetData(DataKeys.Articoli), "Codice", "B")
         Dim listinoB = Add(b.GetData(DataKeys.Listini), "Nome", "B")
-        Add(listinoB.CreateChildView("FK_Listini_ListiniArticoli"), "IdArticolo", 1, "Prezzo", 2D)
-        a.UpdateCompany(DataKeys.Listini, True)
-        b.UpdateCompany(DataKeys.Listini, True)
+        Add(listinoB.CreateChildView("FK_Listini_ListiniArticoli"), "IdArticolo", articoloB("Id"), "Prezzo", 2D)
+        For Each p In {a, b}
+            p.UpdateCompany(DataKeys.Articoli, False)
+            p.UpdateCompany(DataKeys.Listini, True)
+        Next
 
-        Assert.Equal(2, listinoB("Id"))
+        Assert.Equal("2 2", articoloB("Id") & " " & listinoB("Id"))
         Dim prezzi = Provider(id).GetData(DataKeys.ListiniArticoli)
-        Assert.Equal({"1 1", "2 2"}, prezzi.Cast(Of DataRowView)().Select(Function(r) r("IdListino") & " " & r("Prezzo")))
+        Assert.Equal({"1 1 1", "2 2 2"}, prezzi.Cast(Of DataRowView)().Select(Function(r) r("IdListino") & " " & r("IdArticolo") & " " & r("Prezzo")))
     End Sub
 
 End Class
