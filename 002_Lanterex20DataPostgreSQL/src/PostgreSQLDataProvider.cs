@@ -309,8 +309,25 @@ namespace Lanterex20.Data.PostgreSQL
             newRow.LicenseKey = licenseKey;
             aziendeTable.AddAziendeRow(newRow);
             // The row must be saved first so newRow.Id holds the id from the database, which then
-            // names the new schema.
-            UpdateConfig(DataKeys.Aziende);
+            // names the new schema; an Id that another provider took meanwhile gives way to the
+            // next free one.
+            while (true)
+            {
+                try
+                {
+                    UpdateConfig(DataKeys.Aziende);
+                    break;
+                }
+                catch (Exception ex) when (IsConflict(ex))
+                {
+                    using (var cn = (NpgsqlConnection)PostgreSQLDbHelpers.GetConnection(Database, ConnectionOptions))
+                    using (var cmd = new NpgsqlCommand("SELECT MAX(Id) + 1 FROM config.Aziende", cn))
+                    {
+                        cn.Open();
+                        newRow["Id"] = cmd.ExecuteScalar();
+                    }
+                }
+            }
             // The schema is built from the "templateamica" template, and data is copied from the
             // template schema passed in; AddCompany passes "company".
             using (var connection = (NpgsqlConnection)PostgreSQLDbHelpers.CreateDatabaseSchema(Database, newRow.Id.ToString(), new companyDataSet(), ConnectionOptions, true, "templateamica"))

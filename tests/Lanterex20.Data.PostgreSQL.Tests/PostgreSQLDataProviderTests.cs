@@ -65,7 +65,13 @@ namespace Lanterex20.Data.PostgreSQL.Tests
         public void AddCompanyCreatesRowSchemaAndTemplateDataAndDeleteCompanyRemovesThem()
         {
             var provider = Provider();
+            // Another provider reads the config before the company is added, then adds its own.
+            var other = Provider();
+            _ = other.ConfigDataSet;
             var id = provider.AddCompany("Uno srl", "KEY-1", "IT01234567890");
+            var otherId = other.AddCompany("Due srl", null, null);
+            Assert.NotEqual(id, otherId);
+            Assert.Equal(5, Provider(otherId).GetData(DataKeys.ZoneGeografiche).Count);
 
             var reader = Provider(id);
             var row = reader.ConfigDataSet.Aziende.Rows.Find(id);
