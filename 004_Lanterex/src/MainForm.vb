@@ -11,18 +11,6 @@ Public Class MainForm
     ''' <summary>The provider of the active company, set when MainForm loads.</summary>
     Public Shared Property DataProvider As TurboDbDataProvider
 
-    Private Shared ReadOnly Screens As Type() = {GetType(Consultare), GetType(Aggiungere), GetType(Modificare), GetType(DataBinding1), GetType(DataBinding2),
-                                                 GetType(Esportare1), GetType(Esportare2), GetType(Importare1), GetType(Importare2)}
-
-    Public Sub New()
-        InitializeComponent()
-        For Each screen As Type In Screens
-            Dim button As New Button With {.Text = screen.Name, .Tag = screen, .Size = New Drawing.Size(120, 30)}
-            AddHandler button.Click, AddressOf ShowScreen
-            panelScreens.Controls.Add(button)
-        Next
-    End Sub
-
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim folder = Path.Combine(My.Application.Info.DirectoryPath, "Dati")
         DataProvider = OpenData(folder)
@@ -41,8 +29,56 @@ Public Class MainForm
         Return provider
     End Function
 
-    Private Sub ShowScreen(sender As Object, e As EventArgs)
-        Using screen = CType(Activator.CreateInstance(CType(CType(sender, Button).Tag, Type)), Form)
+    Private Sub btnConsultare_Click(sender As Object, e As EventArgs) Handles btnConsultare.Click
+        Using screen As New Consultare
+            screen.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub btnAggiungere_Click(sender As Object, e As EventArgs) Handles btnAggiungere.Click
+        Using screen As New Aggiungere
+            screen.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub btnModificare_Click(sender As Object, e As EventArgs) Handles btnModificare.Click
+        Using screen As New Modificare
+            screen.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub btnDataBinding1_Click(sender As Object, e As EventArgs) Handles btnDataBinding1.Click
+        Using screen As New DataBinding1
+            screen.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub btnDataBinding2_Click(sender As Object, e As EventArgs) Handles btnDataBinding2.Click
+        Using screen As New DataBinding2
+            screen.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub btnEsportare1_Click(sender As Object, e As EventArgs) Handles btnEsportare1.Click
+        Using screen As New Esportare1
+            screen.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub btnEsportare2_Click(sender As Object, e As EventArgs) Handles btnEsportare2.Click
+        Using screen As New Esportare2
+            screen.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub btnImportare1_Click(sender As Object, e As EventArgs) Handles btnImportare1.Click
+        Using screen As New Importare1
+            screen.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub btnImportare2_Click(sender As Object, e As EventArgs) Handles btnImportare2.Click
+        Using screen As New Importare2
             screen.ShowDialog(Me)
         End Using
     End Sub
