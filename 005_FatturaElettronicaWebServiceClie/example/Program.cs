@@ -29,8 +29,8 @@ Show("Download all", await client.Download<Fattura>());
 var second = await client.Download<Fattura>(uploaded[1].Id);
 Show($"Download id {uploaded[1].Id}", [second]);
 
-await Task.Delay(1100); // If-Modified-Since counts whole seconds
 var since = DateTime.Now;
+await Task.Delay(1100); // If-Modified-Since counts whole seconds: the change comes in a later second
 var first = uploaded[0];
 first.Importo = 244.00m;
 await client.Replace(first);
