@@ -35,9 +35,9 @@ namespace Lanterex20.Data.PostgreSQL
 
         public override string GetCancellazioniTableName(string tableName, int companyId)
         {
-            // Unlike GetFullyQualifiedTableName, the company id here is not quoted, so the result
-            // reads 7.Cancellazioni.
-            return string.Format("{0}.{1}", companyId, tableName);
+            // The company id is quoted as in GetFullyQualifiedTableName, so the result reads
+            // "7".Cancellazioni.
+            return string.Format("\"{0}\".{1}", companyId, tableName);
         }
 
         protected override bool SupportsTransactions
@@ -192,9 +192,11 @@ namespace Lanterex20.Data.PostgreSQL
         private NpgsqlCommand GetDeleteCommand(DataTable table, string schema, IDbConnection connection)
         {
             var command = new NpgsqlCommand { Connection = (NpgsqlConnection)connection, CommandTimeout = 600 };
-            // Every table except Accessi deletes by Id; an Accessi row has no Id key used here.
-            command.CommandText = "DELETE FROM \"" + schema + "\"." + table.TableName + " WHERE Id = @Id";
-            command.Parameters.Add(new NpgsqlParameter { SourceColumn = "Id", ParameterName = "Id", DbType = DbType.Int32 });
+            // Every table except Accessi deletes by Id; Accessi rows are keyed by TableName, as in
+            // UPDATE.
+            var key = table.TableName == "Accessi" ? "TableName" : "Id";
+            command.CommandText = "DELETE FROM \"" + schema + "\"." + table.TableName + " WHERE " + key + " = @" + key;
+            command.Parameters.Add(new NpgsqlParameter { SourceColumn = key, ParameterName = key, DbType = key == "Id" ? DbType.Int32 : DbType.String });
             return command;
         }
 
@@ -229,7 +231,7 @@ namespace Lanterex20.Data.PostgreSQL
             {
                 Connection = (NpgsqlConnection)connection,
                 CommandTimeout = 600,
-                CommandText = "INSERT INTO " + GetFullyQualifiedTableName("Cancellazioni", ActiveCompanyId) + " (TableName, IdRecord) VALUES (@TableName, @IdRecord)",
+                CommandText = "INSERT INTO " + GetFullyQualifiedTableName("Cancellazioni", companyId) + " (TableName, IdRecord) VALUES (@TableName, @IdRecord)",
             };
             insertCommand.Parameters.Add(new NpgsqlParameter { SourceColumn = "TableName", ParameterName = "TableName", DbType = DbType.String });
             insertCommand.Parameters.Add(new NpgsqlParameter { SourceColumn = "IdRecord", ParameterName = "IdRecord", DbType = DbType.Int32 });

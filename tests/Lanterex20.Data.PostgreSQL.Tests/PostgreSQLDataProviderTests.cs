@@ -109,11 +109,27 @@ namespace Lanterex20.Data.PostgreSQL.Tests
             anagrafiche[0].Delete();
             b.UpdateCompany(DataKeys.Articoli, false);
             b.UpdateCompany(DataKeys.Anagrafiche, false);
-            Assert.Equal(1L, Sql($"SELECT count(*) FROM \"{id}\".Cancellazioni WHERE TableName = 'Anagrafiche' AND IdRecord = @value", anagrafica["Id"]));
+            Assert.Equal(1L, Sql($"SELECT count(*) FROM {b.GetCancellazioniTableName("Cancellazioni", id)} WHERE TableName = 'Anagrafiche' AND IdRecord = @value", anagrafica["Id"]));
 
             a.Refetch();
             Assert.Equal("Vite M6", a.GetData(DataKeys.Articoli)[0]["Nome"]);
             Assert.Empty(a.GetData(DataKeys.Anagrafiche));
+        }
+
+        [Fact]
+        public void AccessiRowsAreDeletedByTableName()
+        {
+            var id = NewCompany();
+            var provider = Provider(id);
+            var accessi = provider.GetData(DataKeys.Accessi);
+            Add(accessi, "TableName", "Articoli", "TimeStamp", DateTime.UtcNow);
+            Add(accessi, "TableName", "Listini", "TimeStamp", DateTime.UtcNow);
+            provider.UpdateCompany(DataKeys.Accessi, false);
+
+            accessi.Table.Rows.Find("Articoli").Delete();
+            provider.UpdateCompany(DataKeys.Accessi, false);
+
+            Assert.Equal("Listini", Sql($"SELECT string_agg(TableName, ',') FROM \"{id}\".Accessi"));
         }
 
         [Fact]
