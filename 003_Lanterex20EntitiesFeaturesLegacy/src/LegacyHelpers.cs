@@ -224,9 +224,8 @@ namespace Lanterex20.Entities.Features.Legacy
         /// </summary>
         public static ApplicationFolders GetApplicationFolder(this IFeature feature)
         {
-            // Unlike GetTag, this switch has no neutral fallback. A null feature, or any class
-            // without a case here, throws ArgumentOutOfRangeException. Callers that walk a whole
-            // feature list must be ready for that.
+            // Unlike GetTag, this switch has no neutral fallback. A null feature, or a class
+            // without a case here (none of those in Features), throws ArgumentOutOfRangeException.
             switch (feature)
             {
                 case AnagraficaFeature af:
@@ -261,6 +260,8 @@ namespace Lanterex20.Entities.Features.Legacy
                     return ApplicationFolders.Contabilità;
                 case LiquidazioneIvaFeature af:
                     return ApplicationFolders.Contabilità;
+                case ColoriFeature af:
+                    return ApplicationFolders.Tabelle;
                 case DdtClientiFeature af:
                     return ApplicationFolders.Vendite;
                 case DdtFornitoriFeature af:
@@ -268,6 +269,8 @@ namespace Lanterex20.Entities.Features.Legacy
                 case DistintaRiBaFeature af:
                     return ApplicationFolders.Contabilità;
                 case ElaborazioneRegistroIvaFeature af:
+                    return ApplicationFolders.Contabilità;
+                case ElencoClientiFornitoriFeature af:
                     return ApplicationFolders.Contabilità;
                 case FattureProFormaClientiFeature af:
                     return ApplicationFolders.Vendite;
@@ -369,6 +372,8 @@ namespace Lanterex20.Entities.Features.Legacy
                     return ApplicationFolders.Vendite;
                 case ScadenzaFeature af:
                     return ApplicationFolders.Contabilità;
+                case ScontriniFeature af:
+                    return ApplicationFolders.Vendite;
                 case SpesaFeature af:
                     return ApplicationFolders.Tabelle;
                 case SpesometroFeature af:

@@ -36,8 +36,11 @@ namespace Lanterex20.Entities.Features.Legacy.Tests
             Assert.Equal(ApplicationFolders.Tabelle, new RegistroIvaFeature().GetApplicationFolder());
             Assert.Throws<ArgumentOutOfRangeException>(() => ((IFeature)null).GetApplicationFolder());
             var without = All.Where(f => { try { f.GetApplicationFolder(); return false; } catch (ArgumentOutOfRangeException) { return true; } });
-            Assert.Equal("AgentiFeature CapiAreaFeature ClientiFeature ColoriFeature ElencoClientiFornitoriFeature FornitoriFeature IndirizziFeature ScontriniFeature VettoriFeature",
+            Assert.Equal("AgentiFeature CapiAreaFeature ClientiFeature FornitoriFeature IndirizziFeature VettoriFeature",
                 string.Join(" ", without.Select(f => f.Name).OrderBy(s => s, StringComparer.Ordinal)));
+            // The features of the Features list have a folder each.
+            Assert.Equal(new[] { ApplicationFolders.Tabelle, ApplicationFolders.Contabilità, ApplicationFolders.Vendite },
+                LegacyHelpers.Features.Where(f => f is ColoriFeature || f is ElencoClientiFornitoriFeature || f is ScontriniFeature).Select(f => f.GetApplicationFolder()));
         }
 
         [Fact]
