@@ -60,11 +60,10 @@ namespace Lanterex
             byte[] messageBytes = encoding.GetBytes(signedPayload);
             using HMACSHA256 hmacsha256 = new(keyByte);
             byte[] hashmessage = hmacsha256.ComputeHash(messageBytes);
-            // Lower-case hex with no dashes, matching the header format; this is an ordinary
-            // string comparison.
+            // Lower-case hex with no dashes, matching the header format; compared in constant time.
             string computedSignature = BitConverter.ToString(hashmessage).Replace("-", "").ToLower();
 
-            if (v1 != computedSignature)
+            if (!CryptographicOperations.FixedTimeEquals(encoding.GetBytes(v1), encoding.GetBytes(computedSignature)))
                 throw new ApplicationException();
 
             // Deserialization happens only after the signature check passes.
