@@ -15,6 +15,7 @@ namespace Lanterex
         private static readonly string AgentName;
         private static readonly Version AgentVersion;
         private static readonly System.Net.Http.Headers.MediaTypeWithQualityHeaderValue MediaType;
+        private static readonly HttpMessageHandler SharedHandler = new HttpClientHandler();
 
         /// <summary>
         /// The default timeout is 100 seconds. It is read each time a client is built, so a change
@@ -30,12 +31,12 @@ namespace Lanterex
         }
 
         /// <summary>
-        /// A new HttpClient is built for each request. When Configuration.HttpMessageHandler is
-        /// set, that one handler is shared by all of these clients.
+        /// A new HttpClient is built for each request over one shared handler, so connections are
+        /// pooled: Configuration.HttpMessageHandler when set, else a handler of this class.
         /// </summary>
         private static HttpClient PreparedClient(IAuthentication authentication)
         {
-            var httpClient = Configuration.HttpMessageHandler != null ? new HttpClient(Configuration.HttpMessageHandler) : new HttpClient();
+            var httpClient = Configuration.HttpMessageHandler != null ? new HttpClient(Configuration.HttpMessageHandler) : new HttpClient(SharedHandler, false);
             httpClient.Timeout = Timeout;
 
             // The API key and the application id are both required; either one missing throws

@@ -1,3 +1,5 @@
+using System.Net;
+using System.Net.Sockets;
 using System.Security.Cryptography;
 using System.Text;
 using Xunit;
@@ -33,6 +35,30 @@ public class UtilsTests
         Assert.Throws<ApplicationException>(() => Utils.ConstructEvent(json, Sign(json, DateTime.UtcNow, "altro"), "segreto"));
         Assert.Throws<ApplicationException>(() => Utils.ConstructEvent(json, Sign(json, DateTime.UtcNow.AddMinutes(-6), "segreto"), "segreto"));
         Assert.Throws<ApplicationException>(() => Utils.ConstructEvent(json, Sign(json, DateTime.UtcNow, "segreto", "v1"), "segreto"));
+    }
+
+    [Fact]
+    public async Task Requests_without_a_handler_share_one_connection()
+    {
+        Configuration.SetApiKey("tests-api-key");
+        Configuration.SetApplicationId("Lanterex.Tests");
+        var free = new TcpListener(IPAddress.Loopback, 0);
+        free.Start();
+        var uri = new Uri($"http://127.0.0.1:{((IPEndPoint)free.LocalEndpoint).Port}/");
+        free.Stop();
+        using var listener = new HttpListener();
+        listener.Prefixes.Add(uri.ToString());
+        listener.Start();
+        var clientPorts = new HashSet<int>();
+        for (var i = 0; i < 3; i++)
+        {
+            var request = RestClient.Get(uri, new TokenAuthentication());
+            var context = await listener.GetContextAsync();
+            clientPorts.Add(context.Request.RemoteEndPoint.Port);
+            context.Response.Close();
+            await request;
+        }
+        Assert.Single(clientPorts);
     }
 
     [Fact]
