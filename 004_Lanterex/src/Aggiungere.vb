@@ -66,8 +66,7 @@ Public Class Aggiungere
             MessageBox.Show("Database aggiornato con le ultime modifiche.", "Update", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
             MessageBox.Show("Si è verificato un errore durante l'aggiornamento del database.", "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            ' The warning shows first, then the exception still reaches the caller.
-            Throw ex
+            ' The warning is the handling; nothing is rethrown from the click event.
         End Try
     End Sub
 End Class

@@ -113,8 +113,7 @@ Public Class Modificare
       MessageBox.Show("Database aggiornato con le ultime modifiche.", "Update", MessageBoxButtons.OK, MessageBoxIcon.Information)
     Catch ex As Exception
       MessageBox.Show("Si è verificato un errore durante l'aggiornamento del database.", "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-      ' After the message the error is raised again to the caller.
-      Throw ex
+      ' The message is the handling; nothing is rethrown from the click event.
     End Try
   End Sub
 

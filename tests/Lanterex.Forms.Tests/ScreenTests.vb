@@ -89,6 +89,19 @@ Public Class ScreenTests
                      End Sub)
     End Sub
 
+    ''' <summary>Opens the screen with no data provider and clicks its update: it warns and goes on.</summary>
+    Private Sub UpdateWithoutProviderWarns(Of T As {Form, New})()
+        MainForm.DataProvider = Nothing
+        Dim form = Open(Of T)()
+        Dim title As String = Nothing
+        OnNextDialog(Sub(dialog)
+                         title = dialog.Text
+                         dialog.Close()
+                     End Sub)
+        Click(form, "btnUpdate")
+        Assert.Equal("Update Error", title)
+    End Sub
+
     <Fact>
     Public Sub MainFormOpensTheDataFolderBesideTheProgramAndEachScreen()
         Dim form = Open(Of MainForm)()
@@ -134,6 +147,11 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
+    Public Sub AggiungereWarnsWithoutCrashingWhenTheUpdateFails()
+        UpdateWithoutProviderWarns(Of Aggiungere)()
+    End Sub
+
+    <Fact>
     Public Sub ModificareEditsCodiceAndNomeDeletesAnArticleAndSaves()
         Save(DataKeys.Articoli, {"Codice", "A1", "Nome", "Vite"}, {"Codice", "A2", "Nome", "Dado"})
         Dim form = Open(Of Modificare)()
@@ -153,6 +171,11 @@ Public Class ScreenTests
         Dim articoli = Saved(DataKeys.Articoli)
         Assert.Equal("B1 Vite M6", articoli.Cast(Of DataRowView)().Select(Function(r) r("Codice") & " " & r("Nome")).Single())
         Assert.Equal({"Articoli 2"}, Saved(DataKeys.Cancellazioni).Cast(Of DataRowView)().Select(Function(r) r("TableName") & " " & r("IdRecord")))
+    End Sub
+
+    <Fact>
+    Public Sub ModificareWarnsWithoutCrashingWhenTheUpdateFails()
+        UpdateWithoutProviderWarns(Of Modificare)()
     End Sub
 
     <Fact>
