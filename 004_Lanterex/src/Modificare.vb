@@ -52,6 +52,8 @@ Public Class Modificare
 	'-----------------------------------------------------------------------------------------------------	
 	Private Sub btnEdit_Click(sender As Object, e As EventArgs) Handles btnEdit.Click
 		'Prepara a modificare i dati
+		' With no article in the list (none loaded, or the last one deleted) there is nothing to edit.
+		If m_articolo Is Nothing Then Return
 		gbArticoli.Enabled = False
 		' Loading and saving are locked while editing, so the list cannot be refilled under the
 		' row being edited.
@@ -87,11 +89,14 @@ Public Class Modificare
 	'-----------------------------------------------------------------------------------------------------	
 	Private Sub btnDelete_Click(sender As Object, e As EventArgs) Handles btnDelete.Click
 		'Consentiamo all'utente di eliminare questo record
+		If m_articolo Is Nothing Then Return
 		If MessageBox.Show(String.Format("Confermi eliminazione di {0}", listArticoli.Text), "Elimina", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = System.Windows.Forms.DialogResult.OK Then
       Dim position As Integer = listArticoli.SelectedIndex
       ' Delete only marks the row as deleted. The view then drops it, so list positions still
       ' match view positions after the refill.
       m_articolo.Delete()
+      ' The deleted row is no article to edit or delete; selecting a remaining item sets the next.
+      m_articolo = Nothing
       FillListBox()
       If listArticoli.Items.Count > 0 Then
         ' Keep the same position, or move to the new last item when the last one was deleted. For

@@ -174,6 +174,27 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
+    Public Sub ModificareEditsAndDeletesNothingWhenNoArticleIsLeft()
+        Save(DataKeys.Articoli, {"Codice", "A1", "Nome", "Vite"})
+        Dim form = Open(Of Modificare)()
+        Click(form, "btnLoad")
+        AnswerNextDialog()
+        Click(form, "btnDelete")
+        Click(form, "btnEdit")
+        Click(form, "btnOk")
+        ' With no article left, Elimina asks nothing: this answer goes to the update's message.
+        AnswerNextDialog()
+        Click(form, "btnDelete")
+        Dim empty = Open(Of Modificare)()
+        Click(empty, "btnLoad")
+        Click(empty, "btnEdit")
+        Click(empty, "btnOk")
+        Click(form, "btnUpdate")
+
+        Assert.Equal(0, Saved(DataKeys.Articoli).Count)
+    End Sub
+
+    <Fact>
     Public Sub ModificareWarnsWithoutCrashingWhenTheUpdateFails()
         UpdateWithoutProviderWarns(Of Modificare)()
     End Sub
