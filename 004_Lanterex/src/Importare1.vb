@@ -75,10 +75,13 @@ Public Class Importare1
                 row.BeginEdit()
                 row("Codice") = lines(0)
                 row("Nome") = lines(1)
-                ' Stored as a short date string in the current culture.
-                row("DataInserimento") = Now.ToShortDateString
-                row("UMMovimenti") = "N"
-                row("UMInventario") = row("UMMovimenti")
+                ' Stored as a short date string in the current culture. Only a new article gets
+                ' them: an existing one keeps its date and units.
+                If position = -1 Then
+                    row("DataInserimento") = Now.ToShortDateString
+                    row("UMMovimenti") = "N"
+                    row("UMInventario") = row("UMMovimenti")
+                End If
                 row.EndEdit()
 
             End While

@@ -272,7 +272,7 @@ Public Class ScreenTests
 
     <Fact>
     Public Sub Importare1AddsNewCodesAndUpdatesKnownOnesFromTheFileBesideTheProgram()
-        Save(DataKeys.Articoli, {"Codice", "ART002", "Nome", "Vecchio", "UMMovimenti", "PZ"})
+        Save(DataKeys.Articoli, {"Codice", "ART002", "Nome", "Vecchio", "UMMovimenti", "PZ", "DataInserimento", New DateTime(2020, 1, 1)})
         Dim form = Open(Of Importare1)()
         Click(form, "Button1")
 
@@ -280,7 +280,9 @@ Public Class ScreenTests
         Dim articoli = Saved(DataKeys.Articoli)
         articoli.Sort = "Codice"
         Assert.Equal(5, articoli.Count)
-        Assert.Equal("Bullone M8x40 N", articoli(1)("Nome") & " " & articoli(1)("UMMovimenti"))
+        Assert.Equal("Bullone M8x40 PZ", articoli(1)("Nome") & " " & articoli(1)("UMMovimenti"))
+        Assert.Equal(New DateTime(2020, 1, 1), articoli(1)("DataInserimento"))
+        Assert.Equal("N", articoli(0)("UMMovimenti"))
     End Sub
 
     <Fact>
