@@ -94,6 +94,9 @@ Public Class Importare1
 
         Catch ex As Exception
             Throw New ApplicationException("Si è verificato un problema durante l'import degli articoli.", ex)
+        Finally
+            ' Also when a line fails, so the input file is not left open.
+            reader.Close()
         End Try
 
         'Aggiorniamo il database:
