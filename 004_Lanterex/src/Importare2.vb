@@ -19,7 +19,7 @@ Public Class Importare2
         End If
 
         edtInput.Text = Path.Combine(My.Application.Info.DirectoryPath, "articoli e prezzi.txt")
-        cboListino.DataSource = provider.GetData(Lanterex20.Data.Core.DataKeys.Listini)
+        cboListino.DataSource = provider?.GetData(Lanterex20.Data.Core.DataKeys.Listini)
         cboListino.DisplayMember = "Nome"
         cboListino.ValueMember = "Id"
     End Sub

@@ -318,4 +318,11 @@ Public Class ScreenTests
         Assert.Equal({"Estate", "Listino Nuovo"}, Saved(DataKeys.Listini).Cast(Of DataRowView)().Select(Function(r) r("Nome")))
     End Sub
 
+    <Fact>
+    Public Sub Importare2OpensWithoutADataProvider()
+        MainForm.DataProvider = Nothing
+        Dim form = Open(Of Importare2)()
+        Assert.Equal(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "articoli e prezzi.txt"), Find(Of TextBox)(form, "edtInput").Text)
+    End Sub
+
 End Class
