@@ -144,6 +144,9 @@ Public Class Importare2
             ' Any failing line stops the import; rows already edited stay in the views and are not
             ' saved, since the save step is not reached.
             Throw New ApplicationException("Si è verificato un problema durante l'import degli articoli: " & ex.Message, ex)
+        Finally
+            ' Also when a line fails, so the input file is not left open.
+            f.Close()
         End Try
 
         Try
