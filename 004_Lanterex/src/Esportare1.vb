@@ -66,23 +66,24 @@ Public Class Esportare1
 
                 line.Append(row("RagioneSociale1").ToString())
                 ' RagioneSociale2, when present, is joined to RagioneSociale1 with a space, so
-                ' both share the first field.
+                ' both share the first field, quoted as one where needed.
                 If Not String.IsNullOrEmpty(row("RagioneSociale2").ToString()) Then
                     line.Append(" " & row("RagioneSociale2").ToString())
                 End If
+                line = New StringBuilder(Campo(line.ToString()))
                 line.Append(","c)
-                line.Append(row("indirizzo").ToString() & ",")
-                line.Append(row("Località").ToString() & ",")
-                line.Append(row("CAP").ToString() & ",")
-                line.Append(row("Provincia").ToString() & ",")
-                line.Append(row("Email").ToString() & ",")
-                line.Append(row("Telefono1").ToString() & ",")
-                line.Append(row("Telefono2").ToString() & ",")
-                line.Append(row("Fax").ToString() & ",")
-                line.Append(row("Note").ToString() & ",")
-                line.Append(row("NoteImportanti").ToString() & ",")
-                line.Append(row("PartitaIVA").ToString() & ",")
-                line.Append(row("CodiceFiscale").ToString() & ",")
+                line.Append(Campo(row("indirizzo").ToString()) & ",")
+                line.Append(Campo(row("Località").ToString()) & ",")
+                line.Append(Campo(row("CAP").ToString()) & ",")
+                line.Append(Campo(row("Provincia").ToString()) & ",")
+                line.Append(Campo(row("Email").ToString()) & ",")
+                line.Append(Campo(row("Telefono1").ToString()) & ",")
+                line.Append(Campo(row("Telefono2").ToString()) & ",")
+                line.Append(Campo(row("Fax").ToString()) & ",")
+                line.Append(Campo(row("Note").ToString()) & ",")
+                line.Append(Campo(row("NoteImportanti").ToString()) & ",")
+                line.Append(Campo(row("PartitaIVA").ToString()) & ",")
+                line.Append(Campo(row("CodiceFiscale").ToString()) & ",")
 
                 ' TrimEnd removes the trailing separator, but also any empty trailing fields. A
                 ' row with no PartitaIVA and no CodiceFiscale ends after NoteImportanti, so lines
@@ -121,5 +122,14 @@ Public Class Esportare1
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' The value as one CSV field: in double quotes, with any quote doubled, when it holds a comma,
+    ''' a quote or a line break; as it is otherwise.
+    ''' </summary>
+    Private Shared Function Campo(value As String) As String
+        If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return value
+        Return """" & value.Replace("""", """""") & """"
+    End Function
 
 End Class

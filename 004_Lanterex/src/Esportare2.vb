@@ -68,8 +68,9 @@ Public Class Esportare2
     End Sub
 
     ''' <summary>
-    ''' Values are written with ToString, without quoting or escaping. Errors come back as
-    ''' ApplicationException with the cause as inner exception.
+    ''' Values are written with ToString, in double quotes with any quote doubled when they hold the
+    ''' separator, a quote or a line break. Errors come back as ApplicationException with the cause
+    ''' as inner exception.
     ''' </summary>
     Private Function ExportData(ByRef dataSource As DataView, outputPath As String, splitter As Char, ignoreIdFields As Boolean) As Integer
 
@@ -114,7 +115,7 @@ Public Class Esportare2
                 'Concateniamo la linea dei dati:
                 FieldsGroup = New Text.StringBuilder
                 For Each index In FieldsList
-                    FieldsGroup.Append(recordView(index).ToString & splitter)
+                    FieldsGroup.Append(Campo(recordView(index).ToString, splitter) & splitter)
                 Next
                 ' TrimEnd strips every trailing separator, so with "," the values A, empty,
                 ' empty give "A", not "A,,".
@@ -137,6 +138,15 @@ Public Class Esportare2
 
         End Try
 
+    End Function
+
+    ''' <summary>
+    ''' The value as one field: in double quotes, with any quote doubled, when it holds the
+    ''' separator, a quote or a line break; as it is otherwise.
+    ''' </summary>
+    Private Shared Function Campo(value As String, splitter As Char) As String
+        If value.IndexOfAny(New Char() {splitter, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return value
+        Return """" & value.Replace("""", """""") & """"
     End Function
 
 #Region "Overloads"

@@ -243,6 +243,23 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
+    Public Sub Esportare1And2QuoteAFieldWithACommaAQuoteOrALineBreak()
+        Save(DataKeys.Anagrafiche, {"RagioneSociale1", "Rossi, ""Il Sole""", "Indirizzo", "Via Po 1, int. 2", "Note", "Ritira" & vbLf & "al mattino", "IsCliente", True})
+        Dim form = Open(Of Esportare1)()
+        AnswerNextDialog()
+        Click(form, "btnExport")
+        Dim expected = "'Rossi, ''Il Sole''','Via Po 1, int. 2',,,,,,,,'Ritira" & vbLf & "al mattino'"
+        Assert.Equal(expected.Replace("'", """") & Environment.NewLine, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "export.txt")))
+
+        Dim esportare2 = Open(Of Esportare2)()
+        Dim output = Path.Combine(folder, "export.txt")
+        Find(Of TextBox)(esportare2, "edtOutputPath").Text = output
+        AnswerNextDialog()
+        Click(esportare2, "btnExport")
+        Assert.Contains(",""Via Po 1, int. 2"",", File.ReadAllText(output))
+    End Sub
+
+    <Fact>
     Public Sub Esportare2WritesAnyTableWithOrWithoutTheIdFields()
         Save(DataKeys.Listini, {"Nome", "Base"})
         Save(DataKeys.ListiniArticoli, {"IdListino", 1, "IdArticolo", 3, "Prezzo", 2.5D})
