@@ -85,10 +85,9 @@ Public Class Esportare1
                 line.Append(Campo(row("PartitaIVA").ToString()) & ",")
                 line.Append(Campo(row("CodiceFiscale").ToString()) & ",")
 
-                ' TrimEnd removes the trailing separator, but also any empty trailing fields. A
-                ' row with no PartitaIVA and no CodiceFiscale ends after NoteImportanti, so lines
-                ' can have fewer than 13 fields.
-                writer.WriteLine(line.ToString().TrimEnd(","c))
+                ' Only the last separator goes, so a row with no PartitaIVA and no CodiceFiscale
+                ' still has its 13 fields, the last two empty.
+                writer.WriteLine(line.ToString(0, line.Length - 1))
 
                 count += 1
                 lblStato.Text = "Esportato cliente n° " & count.ToString

@@ -117,9 +117,9 @@ Public Class Esportare2
                 For Each index In FieldsList
                     FieldsGroup.Append(Campo(recordView(index).ToString, splitter) & splitter)
                 Next
-                ' TrimEnd strips every trailing separator, so with "," the values A, empty,
-                ' empty give "A", not "A,,".
-                writer.WriteLine(FieldsGroup.ToString.TrimEnd(splitter))
+                ' Only the last separator goes, so with "," the values A, empty, empty give "A,,",
+                ' as many fields as the header.
+                writer.WriteLine(FieldsGroup.ToString(0, FieldsGroup.Length - 1))
 
                 recordCounter += 1
             Next

@@ -239,7 +239,7 @@ Public Class ScreenTests
         AnswerNextDialog()
         Click(form, "btnExport")
 
-        Assert.Equal({"Rossi & Figli,Via Po 1,Torino"}, File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "export.txt")))
+        Assert.Equal({"Rossi & Figli,Via Po 1,Torino,,,,,,,,,,"}, File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "export.txt")))
     End Sub
 
     <Fact>
@@ -248,7 +248,7 @@ Public Class ScreenTests
         Dim form = Open(Of Esportare1)()
         AnswerNextDialog()
         Click(form, "btnExport")
-        Dim expected = "'Rossi, ''Il Sole''','Via Po 1, int. 2',,,,,,,,'Ritira" & vbLf & "al mattino'"
+        Dim expected = "'Rossi, ''Il Sole''','Via Po 1, int. 2',,,,,,,,'Ritira" & vbLf & "al mattino',,,"
         Assert.Equal(expected.Replace("'", """") & Environment.NewLine, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "export.txt")))
 
         Dim esportare2 = Open(Of Esportare2)()
