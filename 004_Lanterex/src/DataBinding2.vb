@@ -1,7 +1,7 @@
 Imports Lanterex20.Data.Core
 Public Class DataBinding2
 
-    Private m_Tag As DataKeys
+    Private m_Tag As DataKeys?
 
     Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
         listTabelle.Items.Clear()
@@ -23,14 +23,14 @@ Public Class DataBinding2
             DataGridView1.DataSource = Dati
             Cursor.Current = Cursors.Default
         Else
-            ' Nothing on an enum is its zero value, which btnUpdate then passes as the table key.
+            ' No table is chosen, so btnUpdate saves none.
             m_Tag = Nothing
         End If
     End Sub
 
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
-        ' Sends the key of the table last selected in the list.
-        MainForm.DataProvider.UpdateCompany(m_Tag, False)
+        ' Sends the key of the table selected in the list, if any.
+        If m_Tag.HasValue Then MainForm.DataProvider.UpdateCompany(m_Tag.Value, False)
         MainForm.DataProvider.Refetch()
     End Sub
 
