@@ -23,7 +23,7 @@ namespace Lanterex
     public static async Task<HttpResponseMessage> GetOrAddAsync(string key,
       Func<Task<HttpResponseMessage>> getter)
     {
-      Keys.Add(key);
+      lock (Keys) Keys.Add(key);
       return await CachingService.GetOrAddAsync(key, getter);
     }
 
@@ -33,7 +33,7 @@ namespace Lanterex
     /// </summary>
     public static void Remove(string key)
     {
-      Keys.Remove(key);
+      lock (Keys) Keys.Remove(key);
       CachingService.Remove(key);
     }
 
@@ -44,10 +44,14 @@ namespace Lanterex
     public static void RemoveWithPrefix(string prefix)
     {
       // Entries are evicted while the set is only being read. The set is pruned afterwards,
-      // because removing from a HashSet during its own enumeration would throw.
-      foreach (var key in Keys.Where(a => a.StartsWith(prefix)))
-        CachingService.Remove(key);
-      Keys.RemoveWhere(a => a.StartsWith(prefix));
+      // because removing from a HashSet during its own enumeration would throw. The set is
+      // locked throughout, as on every change, since requests on other threads change it.
+      lock (Keys)
+      {
+        foreach (var key in Keys.Where(a => a.StartsWith(prefix)))
+          CachingService.Remove(key);
+        Keys.RemoveWhere(a => a.StartsWith(prefix));
+      }
     }
   }
 }

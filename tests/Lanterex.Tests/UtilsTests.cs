@@ -62,6 +62,20 @@ public class UtilsTests
     }
 
     [Fact]
+    public async Task Cache_keys_added_and_removed_from_many_threads()
+    {
+        var added = new Task[20000];
+        Parallel.For(0, added.Length, i =>
+        {
+            added[i] = CacheService.GetOrAddAsync($"parallel-{i % 50}-{i}", () => Task.FromResult(new HttpResponseMessage()));
+            if (i % 10 == 0) CacheService.RemoveWithPrefix($"parallel-{i % 50}-");
+        });
+        await Task.WhenAll(added);
+        CacheService.RemoveWithPrefix("parallel-");
+        Assert.DoesNotContain(CacheService.Keys, k => k.StartsWith("parallel-"));
+    }
+
+    [Fact]
     public void Conto_raw_to_conto()
     {
         Assert.Equal("1.20.333", Utils.ContoRawToConto("    1   20  333"));
