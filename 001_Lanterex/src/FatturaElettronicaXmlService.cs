@@ -126,13 +126,9 @@ namespace Lanterex
             byte[] fileBytes = File.ReadAllBytes(filePath);
 
             // fire the request
-            TimeSpan originalTimeout = RestClient.Timeout;
-            // A large archive can take longer than the client timeout, so no limit applies during
-            // the upload; the client is shared, so other calls in flight see the same setting.
-            RestClient.Timeout = Timeout.InfiniteTimeSpan;
-            HttpResponseMessage httpResponseMessage = await RestClient.Post(BulkOperationsUri(settings), fileBytes, Path.GetFileName(filePath), authentication);
-            // The previous timeout is put back once the upload has finished.
-            RestClient.Timeout = originalTimeout;
+            // A large archive can take longer than the client timeout, so no limit applies to this
+            // upload; RestClient.Timeout is left as it is for the other calls.
+            HttpResponseMessage httpResponseMessage = await RestClient.Post(BulkOperationsUri(settings), fileBytes, Path.GetFileName(filePath), authentication, Timeout.InfiniteTimeSpan);
 
             // Get response
             Response response = await ResponseHelpers.PrepareResponse(httpResponseMessage);

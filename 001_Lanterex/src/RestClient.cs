@@ -19,7 +19,7 @@ namespace Lanterex
 
         /// <summary>
         /// The default timeout is 100 seconds. It is read each time a client is built, so a change
-        /// applies to later requests.
+        /// applies to later requests, except one that gives its own timeout.
         /// </summary>
         public static TimeSpan Timeout { get; set; } = new TimeSpan(0, 0, 100);
 
@@ -34,10 +34,10 @@ namespace Lanterex
         /// A new HttpClient is built for each request over one shared handler, so connections are
         /// pooled: Configuration.HttpMessageHandler when set, else a handler of this class.
         /// </summary>
-        private static HttpClient PreparedClient(IAuthentication authentication)
+        private static HttpClient PreparedClient(IAuthentication authentication, TimeSpan? timeout = null)
         {
             var httpClient = Configuration.HttpMessageHandler != null ? new HttpClient(Configuration.HttpMessageHandler) : new HttpClient(SharedHandler, false);
-            httpClient.Timeout = Timeout;
+            httpClient.Timeout = timeout ?? Timeout;
 
             // The API key and the application id are both required; either one missing throws
             // before any request is sent.
@@ -107,14 +107,14 @@ namespace Lanterex
             return await PreparedClient(authentication).GetAsync(uri);
         }
 
-        public static async Task<HttpResponseMessage> Post(Uri uri, byte[] data, string fileName, IAuthentication authentication)
+        public static async Task<HttpResponseMessage> Post(Uri uri, byte[] data, string fileName, IAuthentication authentication, TimeSpan? timeout = null)
         {
             if (uri == null) throw new ArgumentNullException(nameof(uri));
             if (data == null) throw new ArgumentNullException(nameof(data));
             if (fileName == null) throw new ArgumentNullException(nameof(fileName));
             if (authentication == null) throw new ArgumentNullException(nameof(authentication));
 
-            var httpClient = PreparedClient(authentication);
+            var httpClient = PreparedClient(authentication, timeout);
             using (var content = new MultipartFormDataContent())
             using (var fileContent = new ByteArrayContent(data))
             {

@@ -177,6 +177,15 @@ public class ComputingJobsTests
     }
 
     [Fact]
+    public async Task EInvoiceXml_FailedArchiveUpload_KeepsTheClientTimeout()
+    {
+        var (timeout, archive) = (RestClient.Timeout, Path.GetTempFileName());
+        try { await Assert.ThrowsAsync<HttpRequestException>(() => new FatturaElettronicaXmlService().AddManyAsArchive(archive, StandInFixture.With(s => s.BaseAddress = new Uri("https://localhost:1/")))); }
+        finally { File.Delete(archive); }
+        Assert.Equal(timeout, RestClient.Timeout);
+    }
+
+    [Fact]
     public async Task FileResponse_WithoutZipContentType_IsWrittenWithoutZipExtension()
     {
         var message = new HttpResponseMessage(HttpStatusCode.OK) { Content = new ByteArrayContent(new byte[] { 1, 2 }) };
