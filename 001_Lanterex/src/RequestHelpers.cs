@@ -58,8 +58,9 @@ namespace Lanterex
                 };
 
             // The key combines the token with the full URI, so different users never share cached
-            // responses. HEAD and GET to the same URI share one key.
-            var key = $"{tokenAuthentication.Token}-{uri}";
+            // responses. A HEAD request has its own key, so a GET to the same URI never gets its
+            // bodiless response.
+            var key = $"{tokenAuthentication.Token}-{(headRequest ? "HEAD-" : "")}{uri}";
 
             // The entry is evicted now, when the getter is built, so the next call fetches again
             // and caches the new result.

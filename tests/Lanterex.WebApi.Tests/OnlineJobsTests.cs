@@ -231,7 +231,9 @@ public class OnlineJobsTests
     {
         var service = new MarcaService();
         var marca = (await service.Add(new Marca { Nome = "Cache" })).Result;
+        await RequestHelpers.PerformHeadRequest(new Uri(Configuration.RequestSettings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/1/marca/{marca.Id}"), Configuration.RequestSettings.TokenAuthentication);
         var first = await service.Get(marca.Id);
+        Assert.Equal("Cache", first.Result?.Nome);
         Assert.Same(first.HttpResponseMessage, (await service.Get(marca.Id)).HttpResponseMessage);
         var refreshed = await service.Get(marca.Id, refresh: true);
         Assert.NotSame(first.HttpResponseMessage, refreshed.HttpResponseMessage);
