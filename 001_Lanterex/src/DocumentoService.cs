@@ -82,7 +82,7 @@ namespace Lanterex
 
             // Fire request
             return (await ResponseHelpers.PrepareResponse<DocumentoComputeResult>(await RestClient.Post(
-                new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Lanterex.Configuration.Endpoints[typeof(Documento)]}/compute"), computeData, settings.TokenAuthentication)
+                new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Lanterex.Configuration.Endpoints[typeof(Documento)]}/compute{(ivaEsclusa ? "" : "?ivaesclusa=false")}"), computeData, settings.TokenAuthentication)
                 )).Response;
         }
 

@@ -11,7 +11,7 @@ public static class ComputeApi
         company.MapPost("documento/compute", async (HttpContext c) =>
         {
             var cid = Crud.Company(c, db);
-            return StandIn.Ok(Compute(db, cid, await AdminApi.Read<DocumentoComputeData>(c)));
+            return StandIn.Ok(Compute(db, cid, await AdminApi.Read<DocumentoComputeData>(c), c.Request.Query["ivaesclusa"] != "false"));
         });
 
         company.MapPost("documento/{id:int}/emit", (HttpContext c, int id) =>
@@ -81,11 +81,14 @@ public static class ComputeApi
 
     /// <summary>
     /// Totals from the lines, expenses, discounts, withholding and the VAT rates of the stored
-    /// CausaleIva, with one RiepilogoIva per VAT reason.
+    /// CausaleIva, with one RiepilogoIva per VAT reason. Without ivaEsclusa the amounts of lines
+    /// and expenses include VAT and are first brought back to their taxable part.
     /// </summary>
-    public static DocumentoComputeResult Compute(Db db, int company, DocumentoComputeData d)
+    public static DocumentoComputeResult Compute(Db db, int company, DocumentoComputeData d, bool ivaEsclusa = true)
     {
         if (d.Righe == null) throw new ApiError(400, "Righe is required");
+        for (var i = 0; !ivaEsclusa && i < d.Righe.Count; i++)
+            d.Righe[i].Importo = Math.Round(d.Righe[i].Importo / (1 + Iva(db, company, d.Righe[i].CausaleIvaId, $"Righe[{i}].CausaleIvaId").Aliquota / 100), 2);
         var buckets = new SortedDictionary<int, (decimal Lordo, decimal Netto)>();
         void Add(int? ivaId, string field, decimal lordo, decimal netto)
         {
@@ -99,6 +102,8 @@ public static class ComputeApi
         decimal Net(DocumentoComputeDataBeneServizio r) => r.Importo * factor - (merce == 0 ? 0 : d.ScontoIncondizionatoImporto * r.Importo / merce);
         for (var i = 0; i < d.Righe.Count; i++) Add(d.Righe[i].CausaleIvaId, $"Righe[{i}].CausaleIvaId", d.Righe[i].Importo, Net(d.Righe[i]));
         var spese = d.SpeseDocumento ?? new List<DocumentoComputeDataSpesa>();
+        for (var i = 0; !ivaEsclusa && i < spese.Count; i++)
+            spese[i].Importo = Math.Round(spese[i].Importo / (1 + Iva(db, company, spese[i].CausaleIvaId, $"SpeseDocumento[{i}].CausaleIvaId").Aliquota / 100), 2);
         for (var i = 0; i < spese.Count; i++) Add(spese[i].CausaleIvaId, $"SpeseDocumento[{i}].CausaleIvaId", spese[i].Importo, spese[i].Importo);
         var merceScontata = Math.Round(d.Righe.Sum(Net), 2);
         var cassa = Math.Round(merceScontata * d.CassaPrevidenzialePercentuale / 100, 2);

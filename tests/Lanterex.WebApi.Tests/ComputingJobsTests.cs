@@ -40,6 +40,9 @@ public class ComputingJobsTests
         Assert.Equal(new[] { (100m, 22m), (45m, 0m) }, result.RiepiloghiIva.Select(r => (r.Imponibile, r.Imposta)));
         Assert.Equal((135m, 145m, 45m, 167m, 18m, 149m), (result.TotaleMerceScontata, result.TotaleImponibile, result.TotaleEsente, result.TotaleDocumento, result.TotaleRitenuta, result.NettoAPagare));
 
+        var gross = (await service.Compute(new DocumentoComputeData { Righe = { new() { Importo = 122, CausaleIvaId = iva22 } } }, ivaEsclusa: false)).Result;
+        Assert.Equal((100m, 122m), (gross.TotaleImponibile, gross.TotaleDocumento));
+
         data.Righe[1].CausaleIvaId = null;
         Assert.Contains("Righe[1].CausaleIvaId", (await service.Compute(data)).ProblemDetails.Errors.Keys);
 
