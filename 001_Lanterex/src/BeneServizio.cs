@@ -23,7 +23,7 @@ public class BeneServizio : BaseEntity
     [Column("idprestazione")]
     [RelatedId]
     public int? PrestazioneId { get; set; }
-    public Articolo Prestazione { get; set; }
+    public Prestazione Prestazione { get; set; }
 
     /// <summary>
     /// RequiredIf keys this field on Codice. Check that attribute before making Codice optional.

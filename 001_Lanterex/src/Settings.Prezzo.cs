@@ -22,10 +22,7 @@ public class Prezzo : BaseEntity
 	[Column("idprestazione")]
 	[RelatedId]
 	public int? PrestazioneId { get; set; }
-	/// <summary>
-	/// Typed as Articolo even though its id column is idprestazione.
-	/// </summary>
-	public Articolo Prestazione { get; set; }
+	public Prestazione Prestazione { get; set; }
 
 	/// <summary>
 	/// Stored in column "prezzo".

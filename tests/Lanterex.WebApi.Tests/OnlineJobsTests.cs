@@ -198,6 +198,11 @@ public class OnlineJobsTests
         var price = (await prices.NewInstance()).Result;
         var stored = (await prices.Add(price)).Result;
         Assert.Equal(stored.Id, (await prices.Get(stored.Id)).Result.Id);
+        var prestazione = (await new PrestazioneService().Add(new Prestazione { Codice = "SRV-PREZZO", Nome = "Montaggio" })).Result;
+        var expand = new ExpandOptions<Prezzo>();
+        expand.AddExpand(p => p.Prestazione);
+        var servicePrice = (await prices.Add(new Prezzo { PrestazioneId = prestazione.Id, Importo = 30 })).Result;
+        Assert.Equal("SRV-PREZZO", (await prices.Get(servicePrice.Id, expand)).Result.Prestazione?.Codice);
     }
 
     [Fact]
