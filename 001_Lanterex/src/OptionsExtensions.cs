@@ -112,9 +112,9 @@ namespace Lanterex
                 sb.Append(child.ToQueryString() + ",");
 
             // The group is bracketed, with the last child's dangling connector removed. The
-            // group's own connector follows the closing bracket, which links the group to the next
-            // sibling.
-            return sb.ToString().TrimEnd("$and,").TrimEnd("$or,").TrimEnd(",").TrimEnd() + "] " + filter.Connector.ToQueryString();
+            // group's own connector, if any, follows the closing bracket, which links the group to
+            // the next sibling.
+            return (sb.ToString().TrimEnd("$and,").TrimEnd("$or,").TrimEnd(",").TrimEnd() + "] " + (filter.Connector == Connector.None ? "" : filter.Connector.ToQueryString())).TrimEnd();
         }
 
         /// <summary>
@@ -187,8 +187,8 @@ namespace Lanterex
                 case Connector.Or:
                     return "$or";
                 default:
-                    // Connector.None is not accepted here; WriteFilter checks for None before
-                    // calling this method.
+                    // Connector.None is not accepted here; WriteFilter and the group writer check
+                    // for None before calling this method.
                     throw new ArgumentOutOfRangeException();
             }
         }

@@ -39,6 +39,8 @@ public class QueryStringTests
         var options = new ListOptions<Scadenza>();
         options.AddFilter("Tipo", Operator.EqualTo, TipoScadenza.PagamentoFornitore, Connector.None);
         Assert.Equal($"filter=Tipo $eq {(int)TipoScadenza.PagamentoFornitore}", options.ToQueryString());
+        options.AddFilter(FilterUtils<Scadenza>.NewAggregateFilter(new[] { FilterUtils<Scadenza>.NewFilter("Id", Operator.GreaterThan, 1) }, Connector.None));
+        Assert.Equal($"filter=Tipo $eq {(int)TipoScadenza.PagamentoFornitore},[Id $gt 1]", options.ToQueryString());
     }
 
     [Fact]
