@@ -247,10 +247,10 @@ namespace Lanterex
                     // "31/12/2024 23:59:00".
                     value = ((DateTime)filterBy.Value).ToString("dd/MM/yyyy HH:mm:ss");
                     break;
-                // Only the empty string is quoted, so it stays visible as "" in the query. Other
-                // strings are written bare.
-                case "":
-                    value = $"\"{filterBy.Value}\"";
+                // Strings are quoted, so a comma or space stays in the value and the empty string
+                // is visible as "", and escaped, so an '&' does not end the query parameter.
+                case string _:
+                    value = $"\"{Uri.EscapeDataString((string)filterBy.Value)}\"";
                     break;
                 default:
                     value = filterBy.Value;

@@ -89,9 +89,12 @@ public static class Query
     private static IEnumerable<string> Split(string filter)
     {
         int depth = 0, start = 0;
+        var quoted = false;
         for (var i = 0; i < filter.Length; i++)
         {
-            if (filter[i] == '[') depth++;
+            if (filter[i] == '"') quoted = !quoted;
+            else if (quoted) continue;
+            else if (filter[i] == '[') depth++;
             else if (filter[i] == ']') depth--;
             else if (filter[i] == ',' && depth == 0) { yield return filter[start..i]; start = i + 1; }
         }
@@ -121,13 +124,14 @@ public static class Query
     private static string Text(object value) => Convert.ToString(value, CultureInfo.InvariantCulture) ?? "";
 
     /// <summary>
-    /// Values as WriteFilter writes them: null, "" for the empty string, enums as integers, dates
-    /// as dd/MM/yyyy HH:mm:ss.
+    /// Values as WriteFilter writes them: null, strings in quotes ("" for the empty string), enums
+    /// as integers, dates as dd/MM/yyyy HH:mm:ss.
     /// </summary>
     public static object Parse(string text, Type type)
     {
         if (text == "null") return null;
         if (text == "\"\"") return "";
+        if (text.Length > 1 && text[0] == '"' && text[^1] == '"') text = text[1..^1];
         type = Nullable.GetUnderlyingType(type) ?? type;
         try
         {

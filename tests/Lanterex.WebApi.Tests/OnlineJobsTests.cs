@@ -147,6 +147,10 @@ public class OnlineJobsTests
         Assert.Equal(new[] { "Gamma snc", "Beta S.r.l." }, await Names(o => { o.AddSort(a => a.DataInserimento, Direction.Descending); o.Take = 2; }));
         Assert.Equal(new[] { "Beta S.r.l." }, await Names(o => o.AddFilter(a => a.AreaGeografica.Nome, Operator.EqualTo, "Nord")));
         Assert.Equal(new[] { "Gamma snc", "Beta S.r.l.", "Alfa S.p.A." }, await Names(o => o.AddSort("AreaGeografica.Nome")));
+        var rossi = (await service.Add(NewAnagrafica("Rossi & Figli, snc"))).Result;
+        var byName = new ListOptions<Anagrafica>();
+        byName.AddFilter(a => a.RagioneSociale1, Operator.EqualTo, "Rossi & Figli, snc");
+        Assert.Equal(rossi.Id, Assert.Single((await service.List(byName)).Result).Id);
 
         var options = new ListOptions<Anagrafica> { Skip = 1, Take = 1 };
         options.AddFilter(a => a.Note, Operator.EqualTo, note);
