@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel.DataAnnotations;
+using System.Globalization;
 using Microsoft.AspNetCore.Mvc.ModelBinding.Validation;
 
 namespace Lanterex
@@ -49,9 +50,9 @@ namespace Lanterex
                     iva = iva.TrimStart("IT".ToCharArray());
             }
 
-            // The parse only screens out non-numeric text; the checksum below still parses digit
-            // by digit.
-            if (!Double.TryParse(iva, out double dva))
+            // The parse only screens out anything but digits (no sign, space, separator or
+            // exponent); the checksum below still parses digit by digit.
+            if (!Double.TryParse(iva, NumberStyles.None, CultureInfo.InvariantCulture, out double dva))
                 return false;
 
             if (dva < 0)

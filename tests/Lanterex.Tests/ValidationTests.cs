@@ -30,6 +30,7 @@ public class ValidationTests
         Assert.Empty(Errors(Anagrafica("12345678903", "IT12345678903")));
         Assert.Equal(new[] { "Codice fiscale non valido." }, Errors(Anagrafica("RSSMRA85T10A562T", null!)));
         Assert.Equal(new[] { "Partita Iva non valida." }, Errors(Anagrafica(null!, "12345678904")));
+        Assert.Equal(new[] { "Partita Iva non valida." }, Errors(Anagrafica(null!, "12345678e10")));
         Assert.Contains(Errors(Anagrafica(null!, null!, cliente: false)), e => e.StartsWith("È necessario indicare almeno uno tra"));
     }
 
