@@ -83,9 +83,9 @@ namespace Lanterex
             if (resetToken == null)
                 throw new ArgumentNullException(nameof(resetToken));
 
-            // The reset token goes into the URI path as is, without escaping.
+            // The reset token goes into the URI path escaped, as one segment.
             return await ResponseHelpers.PrepareResponse(await RestClient.Post(
-                new Uri(Configuration.AdminServiceBaseAddress(), $"{RequestHelpers.AdminEntryPoint}/{Configuration.Endpoints[typeof(Account)]}/validateresettoken/{resetToken}"),
+                new Uri(Configuration.AdminServiceBaseAddress(), $"{RequestHelpers.AdminEntryPoint}/{Configuration.Endpoints[typeof(Account)]}/validateresettoken/{Uri.EscapeDataString(resetToken)}"),
                 null));
         }
 
