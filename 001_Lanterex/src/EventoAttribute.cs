@@ -42,7 +42,7 @@ namespace Lanterex
             if (value is IEnumerable ie)
             {
                 foreach (var item in ie)
-                    if (!Eventi.Available.Contains(item.ToString()))
+                    if (!Eventi.Available.Contains(item?.ToString()))
                         return false;
                 return true;
             }

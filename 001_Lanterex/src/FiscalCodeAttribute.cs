@@ -47,9 +47,8 @@ namespace Lanterex
             if (cf.Length == 11 && (cf.StartsWith("9") || cf.StartsWith("8") || new VatAttribute().IsValid(value)))
                 return true;
 
-            // Anchored only at the start, so trailing characters after the 16th are not rejected
-            // by the pattern.
-            string PATTERN = "^[A-Z]{6}\\d{2}[A-Z]\\d{2}[A-Z]\\d{3}[A-Z]";
+            // Anchored at both ends, so characters after the 16th are rejected by the pattern.
+            string PATTERN = "^[A-Z]{6}\\d{2}[A-Z]\\d{2}[A-Z]\\d{3}[A-Z]$";
             Match m = Regex.Match(cf, PATTERN);
             if (!m.Success)
                 return false;

@@ -8,8 +8,8 @@ namespace Lanterex
     public class VatAttribute: ValidationAttributeBase
     {
         /// <summary>
-        /// With prefixAllowd true, a 13-character value is also accepted; its leading IT is removed
-        /// when present.
+        /// With prefixAllowd true, a 13-character value starting with IT is also accepted; its
+        /// leading IT is removed.
         /// </summary>
         public VatAttribute(Boolean prefixAllowd = false)
         {
@@ -47,7 +47,9 @@ namespace Lanterex
                     return false;
 
                 if (iva.StartsWith("IT"))
-                    iva = iva.TrimStart("IT".ToCharArray());
+                    iva = iva.Substring(2);
+                else
+                    return false;
             }
 
             // The parse only screens out anything but digits (no sign, space, separator or
