@@ -58,6 +58,7 @@ namespace Lanterex
 				PrezzoIvato = beneServizio.PrezzoIvato ?? 0M,
 				Quantità = beneServizio.Quantità ?? 0M,
 				CausaleIvaId = beneServizio.CausaleIvaId,
+				ListinoId = beneServizio.ListinoId,
 				IvaEsclusa = ivaEsclusa
 			};
 

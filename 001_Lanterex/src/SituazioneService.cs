@@ -29,12 +29,16 @@ namespace Lanterex
         }
 
         /// <summary>
-        /// Monthly turnover; the settings are not validated before the request.
+        /// Monthly turnover.
         /// </summary>
         public async Task<Response<List<FatturatoMensile>>> FatturatoMensile(RequestSettings settings = null)
         {
             // Init request settings
             settings ??= Configuration.RequestSettings;
+
+            // Validate request settings
+            RequestHelpers.ValidateRequestSettings(settings);
+
             return (await ResponseHelpers.PrepareResponse<List<FatturatoMensile>>(await RestClient.Get(ResourceEndpoint(settings, "fatturatomensile"), settings.TokenAuthentication))).Response;
         }
 
