@@ -89,10 +89,9 @@ namespace Lanterex
 
                     try
                     {
-                        // The stream is rewound before copying. Streams that cannot seek throw
-                        // NotSupportedException, and the response is then returned with Result
-                        // left null.
-                        reader.Seek(0, SeekOrigin.Begin);
+                        // The stream is rewound before copying when it can seek; one that cannot
+                        // is copied from where it stands.
+                        if (reader.CanSeek) reader.Seek(0, SeekOrigin.Begin);
                         await reader.CopyToAsync(ms);
                         response.Result = ms.ToArray();
                     }
@@ -131,9 +130,9 @@ namespace Lanterex
             else
             {
                 // The file is written to the current working directory under a random name. Only
-                // application/zip replies get a ".zip" extension.
+                // application/zip replies, with or without parameters, get a ".zip" extension.
                 response.FileName = Path.GetRandomFileName();
-                if (httpResponseMessage.Content.Headers.ContentType.ToString() == "application/zip")
+                if (httpResponseMessage.Content.Headers.ContentType?.MediaType == "application/zip")
                     response.FileName = Path.GetFileNameWithoutExtension(response.FileName) + ".zip";
 
                 using (var ms = new MemoryStream())
@@ -142,11 +141,11 @@ namespace Lanterex
 
                     try
                     {
-                        // The file is created before the rewind, so a stream that cannot seek
-                        // leaves an empty file behind while FileName is still set.
+                        // The stream is rewound when it can seek; one that cannot is copied from
+                        // where it stands.
                         using (FileStream fs = File.Create(response.FileName))
                         {
-                            reader.Seek(0, SeekOrigin.Begin);
+                            if (reader.CanSeek) reader.Seek(0, SeekOrigin.Begin);
                             await reader.CopyToAsync(fs);
                             fs.Close();
                         }
