@@ -247,10 +247,12 @@ namespace Lanterex
                     // "31/12/2024 23:59:00".
                     value = ((DateTime)filterBy.Value).ToString("dd/MM/yyyy HH:mm:ss");
                     break;
-                // Strings are quoted, so a comma or space stays in the value and the empty string
-                // is visible as "", and escaped, so an '&' does not end the query parameter.
-                case string _:
-                    value = $"\"{Uri.EscapeDataString((string)filterBy.Value)}\"";
+                // Strings are escaped, so an '&' does not end the query parameter. The empty string
+                // is quoted, so it stays visible as "", and so is one holding a comma or a space,
+                // so it is not split.
+                case string text:
+                    value = Uri.EscapeDataString(text);
+                    if (text.Length == 0 || text.IndexOfAny(new[] { ',', ' ' }) >= 0) value = $"\"{value}\"";
                     break;
                 default:
                     value = filterBy.Value;

@@ -21,7 +21,7 @@ public class QueryStringTests
         options.AddFilter(group);
 
         Assert.Equal("expand=Nazione&skip=20&take=10&skipTotalCount&order=RagioneSociale1,-Codice"
-            + "&filter=Nazione.Nome $sw \"It\" $and,DataInserimento $gte 31/12/2024 23:59:00 $or,[Codice $eq \"\" $and,Email $ne null]",
+            + "&filter=Nazione.Nome $sw It $and,DataInserimento $gte 31/12/2024 23:59:00 $or,[Codice $eq \"\" $and,Email $ne null]",
             options.ToQueryString());
     }
 
