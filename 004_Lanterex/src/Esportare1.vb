@@ -70,20 +70,20 @@ Public Class Esportare1
                 If Not String.IsNullOrEmpty(row("RagioneSociale2").ToString()) Then
                     line.Append(" " & row("RagioneSociale2").ToString())
                 End If
-                line = New StringBuilder(Campo(line.ToString()))
+                line = New StringBuilder(Esportare2.Campo(line.ToString(), ","c))
                 line.Append(","c)
-                line.Append(Campo(row("indirizzo").ToString()) & ",")
-                line.Append(Campo(row("Località").ToString()) & ",")
-                line.Append(Campo(row("CAP").ToString()) & ",")
-                line.Append(Campo(row("Provincia").ToString()) & ",")
-                line.Append(Campo(row("Email").ToString()) & ",")
-                line.Append(Campo(row("Telefono1").ToString()) & ",")
-                line.Append(Campo(row("Telefono2").ToString()) & ",")
-                line.Append(Campo(row("Fax").ToString()) & ",")
-                line.Append(Campo(row("Note").ToString()) & ",")
-                line.Append(Campo(row("NoteImportanti").ToString()) & ",")
-                line.Append(Campo(row("PartitaIVA").ToString()) & ",")
-                line.Append(Campo(row("CodiceFiscale").ToString()) & ",")
+                line.Append(Esportare2.Campo(row("indirizzo").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("Località").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("CAP").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("Provincia").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("Email").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("Telefono1").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("Telefono2").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("Fax").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("Note").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("NoteImportanti").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("PartitaIVA").ToString(), ","c) & ",")
+                line.Append(Esportare2.Campo(row("CodiceFiscale").ToString(), ","c) & ",")
 
                 ' Only the last separator goes, so a row with no PartitaIVA and no CodiceFiscale
                 ' still has its 13 fields, the last two empty.
@@ -121,14 +121,5 @@ Public Class Esportare1
         End If
 
     End Sub
-
-    ''' <summary>
-    ''' The value as one CSV field: in double quotes, with any quote doubled, when it holds a comma,
-    ''' a quote or a line break; as it is otherwise.
-    ''' </summary>
-    Private Shared Function Campo(value As String) As String
-        If value.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return value
-        Return """" & value.Replace("""", """""") & """"
-    End Function
 
 End Class

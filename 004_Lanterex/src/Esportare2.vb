@@ -144,7 +144,7 @@ Public Class Esportare2
     ''' The value as one field: in double quotes, with any quote doubled, when it holds the
     ''' separator, a quote or a line break; as it is otherwise.
     ''' </summary>
-    Private Shared Function Campo(value As String, splitter As Char) As String
+    Friend Shared Function Campo(value As String, splitter As Char) As String
         If value.IndexOfAny(New Char() {splitter, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return value
         Return """" & value.Replace("""", """""") & """"
     End Function
