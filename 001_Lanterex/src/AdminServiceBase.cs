@@ -30,14 +30,14 @@ namespace Lanterex
 
 			// Stays empty when no expand options are given, so the URL then ends at the id with no
 			// query string.
-			var x = "";
+			var query = "";
 
 			if (expandOptions != null)
-				x = $"?{expandOptions.ToQueryString()}";
+				query = $"?{expandOptions.ToQueryString()}";
 
 			// Only the first item of the tuple returned by PrepareResponse is passed back to the
 			// caller.
-			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(Configuration.AdminServiceBaseAddress(), $"{RequestHelpers.AdminEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}{x}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(Configuration.AdminServiceBaseAddress(), $"{RequestHelpers.AdminEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
 		}
 
 		/// <summary>
@@ -56,14 +56,14 @@ namespace Lanterex
 			// must pass it even when it is null.
 			RequestHelpers.ValidateRequestSettings(settings, true);
 
-			var x = "";
+			var query = "";
 
 			// A null options object sends no query string, leaving paging and sorting to the
 			// server defaults.
 			if (options != null)
-				x = $"?{options.ToQueryString()}";
+				query = $"?{options.ToQueryString()}";
 
-			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(Configuration.AdminServiceBaseAddress(), RequestHelpers.AdminEntryPoint + "/" + Configuration.Endpoints[typeof(T)] + x), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(Configuration.AdminServiceBaseAddress(), RequestHelpers.AdminEntryPoint + "/" + Configuration.Endpoints[typeof(T)] + query), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
 		}
 
 		/// <summary>

@@ -31,13 +31,13 @@ namespace Lanterex
 			// base address and company id.
 			RequestHelpers.ValidateRequestSettings(settings);
 
-			var x = "";
+			var query = "";
 
 			if (options != null)
-				x = $"?{options.ToQueryString()}";
+				query = $"?{options.ToQueryString()}";
 
 			// The refresh flag is passed on so the caller can bypass a cached copy of this entity.
-			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}/{id}{x}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}/{id}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
 		}
 
 		/// <summary>
@@ -54,14 +54,14 @@ namespace Lanterex
 
 			RequestHelpers.ValidateRequestSettings(settings);
 
-			var x = "";
+			var query = "";
 
 			// With null options no query string is added, so all properties come back with the
 			// default sorting for the entity.
 			if (options != null)
-				x = $"?{options.ToQueryString()}";
+				query = $"?{options.ToQueryString()}";
 
-			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}{x}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
 		}
 
 		/// <summary>
@@ -84,10 +84,10 @@ namespace Lanterex
 				throw new ArgumentNullException(nameof(options));
 
 			// The query string is always present, since options can never be null at this point.
-			var x = $"?{options.ToQueryString()}";
+			var query = $"?{options.ToQueryString()}";
 
 			// The distinct path segment comes after the entity endpoint and before the query.
-			return (await ResponseHelpers.PrepareResponse<List<DistinctPropertyGroup>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}/distinct{x}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<List<DistinctPropertyGroup>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}/distinct{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
 		}
 	}
 }

@@ -31,14 +31,14 @@ namespace Lanterex
 			// point directly.
 			RequestHelpers.ValidateRequestSettings(settings);
 
-			var x = "";
+			var query = "";
 
 			if (expandOptions != null)
-				x = $"?{expandOptions.ToQueryString()}";
+				query = $"?{expandOptions.ToQueryString()}";
 
 			// The path is the entry point, then the entity endpoint, then the id, with no company
 			// segment.
-			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}{x}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
 		}
 
 		/// <summary>
@@ -55,13 +55,13 @@ namespace Lanterex
 
 			RequestHelpers.ValidateRequestSettings(settings);
 
-			var x = "";
+			var query = "";
 
 			if (options != null)
-				x = $"?{options.ToQueryString()}";
+				query = $"?{options.ToQueryString()}";
 
 			// Same shape as the Get URL without the id, followed by any paging or sorting query.
-			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, RequestHelpers.CustomerEntryPoint + "/" + Configuration.Endpoints[typeof(T)] + x), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, RequestHelpers.CustomerEntryPoint + "/" + Configuration.Endpoints[typeof(T)] + query), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
 		}
 	}
 }
