@@ -47,7 +47,7 @@ namespace Lanterex
 		{
 			// A null beneServizio throws a NullReferenceException here, before any request is
 			// made.
-			var x = new BeneServizioComputeData
+			var computeData = new BeneServizioComputeData
 			{
 				Sconto1 = beneServizio.Sconto1 ?? 0M,
 				Sconto2 = beneServizio.Sconto2 ?? 0M,
@@ -63,30 +63,30 @@ namespace Lanterex
 			};
 
 			// Settings handling and validation happen inside the overload that takes compute data.
-			var y = await Compute(x, settings).ConfigureAwait(false);
+			var response = await Compute(computeData, settings).ConfigureAwait(false);
 
 			// When the call fails, Result is null and the entity is returned unchanged.
-			if (y.Result != null)
+			if (response.Result != null)
 			{
 				// Only these four computed values are copied back; the other properties keep the
 				// values the caller passed in.
-				beneServizio.Prezzo = y.Result.Prezzo;
-				beneServizio.PrezzoIvato = y.Result.PrezzoIvato;
-				beneServizio.Importo = y.Result.Importo;
-				beneServizio.PrezzoScontato = y.Result.PrezzoScontato;
+				beneServizio.Prezzo = response.Result.Prezzo;
+				beneServizio.PrezzoIvato = response.Result.PrezzoIvato;
+				beneServizio.Importo = response.Result.Importo;
+				beneServizio.PrezzoScontato = response.Result.PrezzoScontato;
 			}
 
 			// The response metadata is copied so the caller still sees the status, problem details
 			// and rate limit values of the compute call.
 			return new Response<BeneServizio>
 			{
-				HttpResponseMessage = y.HttpResponseMessage,
-				ProblemDetails = y.ProblemDetails,
-				ReadCount = y.ReadCount,
-				ReadTotalCount = y.ReadTotalCount,
-				RateLimitLimit = y.RateLimitLimit,
-				RateLimitRemaining = y.RateLimitRemaining,
-				RateLimitReset = y.RateLimitReset,
+				HttpResponseMessage = response.HttpResponseMessage,
+				ProblemDetails = response.ProblemDetails,
+				ReadCount = response.ReadCount,
+				ReadTotalCount = response.ReadTotalCount,
+				RateLimitLimit = response.RateLimitLimit,
+				RateLimitRemaining = response.RateLimitRemaining,
+				RateLimitReset = response.RateLimitReset,
 				Result = beneServizio
 			};
 		}
