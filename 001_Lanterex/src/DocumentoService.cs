@@ -33,11 +33,11 @@ namespace Lanterex
             if (tipoDocumento == TipoDocumento.None) throw new ArgumentOutOfRangeException(nameof(tipoDocumento));
 
             // Fire request
-            HttpResponseMessage httpResumeMessage = await RestClient.Get(
+            HttpResponseMessage httpResponseMessage = await RestClient.Get(
                 new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Lanterex.Configuration.Endpoints[typeof(Documento)]}/new?TipoDocumento={Convert.ToInt32(tipoDocumento)}"), settings.TokenAuthentication);
 
             // Return response.
-            return (await ResponseHelpers.PrepareResponse<Documento>(httpResumeMessage)).Response;
+            return (await ResponseHelpers.PrepareResponse<Documento>(httpResponseMessage)).Response;
         }
 
         /// <summary>

@@ -26,11 +26,11 @@ namespace Lanterex
             RequestHelpers.ValidateRequestSettings(settings);
 
             // Fire request
-            HttpResponseMessage httpResumeMessage = await RestClient.Get(
+            HttpResponseMessage httpResponseMessage = await RestClient.Get(
                 new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Lanterex.Configuration.Endpoints[typeof(Listino)]}/new?TipoListino={Convert.ToInt32(tipoListino)}"), settings.TokenAuthentication);
 
             // Return response.
-            return (await ResponseHelpers.PrepareResponse<Listino>(httpResumeMessage)).Response;
+            return (await ResponseHelpers.PrepareResponse<Listino>(httpResponseMessage)).Response;
         }
     }
 }
