@@ -52,7 +52,7 @@ namespace Lanterex
         /// When settings.ValidationOverride is set, the query flag asks the server to export
         /// despite validation errors.
         /// </summary>
-        public async Task<Response<FatturaElettronicaExportResult>> XmlExport(FatturaElettronicaExportOptions importOptions, RequestSettings settings = null)
+        public async Task<Response<FatturaElettronicaExportResult>> XmlExport(FatturaElettronicaExportOptions exportOptions, RequestSettings settings = null)
         {
             // Init request settings
             settings ??= Configuration.RequestSettings;
@@ -61,7 +61,7 @@ namespace Lanterex
             RequestHelpers.ValidateRequestSettings(settings);
 
             // Fire request
-            HttpResponseMessage httpResponseMessage = await RestClient.Post(new Uri(settings.BaseAddress, $"{Endpoint(settings.CompanyId)}/export" + (settings.ValidationOverride ? "?validationoverride=true" : "")), importOptions, settings.TokenAuthentication);
+            HttpResponseMessage httpResponseMessage = await RestClient.Post(new Uri(settings.BaseAddress, $"{Endpoint(settings.CompanyId)}/export" + (settings.ValidationOverride ? "?validationoverride=true" : "")), exportOptions, settings.TokenAuthentication);
             return (await ResponseHelpers.PrepareResponse<FatturaElettronicaExportResult>(httpResponseMessage)).Response;
         }
 
