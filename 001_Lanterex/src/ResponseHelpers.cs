@@ -170,12 +170,12 @@ namespace Lanterex
         {
             if (response.HttpResponseMessage.Headers.TryGetValues("X-Rate-Limit-Limit", out var values))
                 response.RateLimitLimit = values.First();
-            if(int.TryParse(response.HttpResponseMessage.Headers.TryGetValues("X-Rate-Limit-Remaining", out values) ? values.First() : null, out var x))
-                response.RateLimitRemaining = x;
+            if(int.TryParse(response.HttpResponseMessage.Headers.TryGetValues("X-Rate-Limit-Remaining", out values) ? values.First() : null, out var remaining))
+                response.RateLimitRemaining = remaining;
             // DateTime.TryParse uses the current culture, so how the reset time is read depends on
             // the machine's settings.
-            if (System.DateTime.TryParse(response.HttpResponseMessage.Headers.TryGetValues("X-Rate-Limit-Reset", out values) ? values.First() : null, out var y))
-                response.RateLimitReset = y;
+            if (System.DateTime.TryParse(response.HttpResponseMessage.Headers.TryGetValues("X-Rate-Limit-Reset", out values) ? values.First() : null, out var reset))
+                response.RateLimitReset = reset;
         }
     }
 }
