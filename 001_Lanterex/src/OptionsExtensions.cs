@@ -261,9 +261,9 @@ namespace Lanterex
 
             // With no connector, the leaf has no trailing part, and TrimEnd removes the extra
             // space.
-            var op = filterBy.Connector == Connector.None ? "" : filterBy.Connector.ToQueryString();
+            var connector = filterBy.Connector == Connector.None ? "" : filterBy.Connector.ToQueryString();
 
-            return $"{filterBy.PropertyName} {filterBy.Operator.ToQueryString()} {value} {op}".TrimEnd();
+            return $"{filterBy.PropertyName} {filterBy.Operator.ToQueryString()} {value} {connector}".TrimEnd();
         }
     }
 }
