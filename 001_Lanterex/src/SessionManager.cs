@@ -14,9 +14,9 @@ namespace Lanterex
         private static readonly string LoginEndpoint = $"{RequestHelpers.AdminEntryPoint}/authenticate";
 
         /// <summary>
-        /// Returns the raw body together with the parsed result; no token is required.
+        /// Returns the parsed result together with the token of the X-Token header; no token is required.
         /// </summary>
-        public static async Task<(Response<LoginResult> Response, string Content)> Login(string userName, string password)
+        public static async Task<(Response<LoginResult> Response, string Token)> Login(string userName, string password)
         {
             // Validate parameters
             if (userName == null) throw new ArgumentNullException(nameof(userName));
