@@ -12,7 +12,7 @@ namespace Lanterex
         /// Example: "IT60X0542811101000000123456" gives ABI 05428, CAB 11101, CC 000000123456 and
         /// CIN X.
         /// </summary>
-        public static (string Abi, string Cab, string Cc, string N26) FromIban(string iban)
+        public static (string Abi, string Cab, string Cc, string Cin) FromIban(string iban)
         {
             if (iban == null)
             {
@@ -41,7 +41,6 @@ namespace Lanterex
             var cc = iban.Substring(15);
             var cin = iban.Substring(4, 1);
 
-            // The fourth element, named N26, holds the CIN character.
             return (abi, cab, cc, cin);
         }
 
