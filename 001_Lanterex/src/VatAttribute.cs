@@ -8,15 +8,15 @@ namespace Lanterex
     public class VatAttribute: ValidationAttributeBase
     {
         /// <summary>
-        /// With prefixAllowd true, a 13-character value starting with IT is also accepted; its
+        /// With prefixAllowed true, a 13-character value starting with IT is also accepted; its
         /// leading IT is removed.
         /// </summary>
-        public VatAttribute(Boolean prefixAllowd = false)
+        public VatAttribute(Boolean prefixAllowed = false)
         {
-            PrefixAllowd = prefixAllowd;
+            PrefixAllowed = prefixAllowed;
         }
 
-        private Boolean PrefixAllowd { get; }
+        private Boolean PrefixAllowed { get; }
 
         protected override ValidationResult IsValid(object value, ValidationContext validationContext)
         {
@@ -40,7 +40,7 @@ namespace Lanterex
 
             if (iva.Length != 11)
             {
-                if (!PrefixAllowd)
+                if (!PrefixAllowed)
                     return false;
 
                 if (iva.Length != 13)
