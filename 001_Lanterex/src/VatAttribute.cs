@@ -54,10 +54,10 @@ namespace Lanterex
 
             // The parse only screens out anything but digits (no sign, space, separator or
             // exponent); the checksum below still parses digit by digit.
-            if (!Double.TryParse(iva, NumberStyles.None, CultureInfo.InvariantCulture, out double dva))
+            if (!Double.TryParse(iva, NumberStyles.None, CultureInfo.InvariantCulture, out double number))
                 return false;
 
-            if (dva < 0)
+            if (number < 0)
                 return false;
 
             // Luhn-style check: digits at even indexes add as is, the others are doubled with 9
