@@ -9,7 +9,7 @@ namespace Lanterex
         /// The allowed values come from ValoriAmmessi on every access, so changes there take effect
         /// without touching this class.
         /// </summary>
-        public override object[] AllowableValues => ValoriAmmessi.Preferenze.CausalePagamentoModelloCU.Select(x => (object)x.Value).ToArray();
+        public override object[] AllowableValues => ValoriAmmessi.Preferenze.CausalePagamentoModelloCU.Select(x => x.Value).ToArray();
 
         public override void AddValidation(ClientModelValidationContext context)
         {

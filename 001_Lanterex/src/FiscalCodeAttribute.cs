@@ -67,7 +67,7 @@ namespace Lanterex
                 s += CF_EVEN_MAP.IndexOf(CF_NORMAL_MAP.ToCharArray()[ CF_CHAR_MAP.IndexOf(cf.ToCharArray()[i]) ]);
             for (int i = 0; i <= 14; i += 2)
                 s += CF_ODD_MAP.IndexOf(CF_NORMAL_MAP.ToCharArray()[ CF_CHAR_MAP.IndexOf(cf.ToCharArray()[i]) ]);
-            return s % 26 == (int)cf.ToCharArray()[15] - (int)'A';
+            return s % 26 == cf.ToCharArray()[15] - 'A';
         }
 
         public override void AddValidation(ClientModelValidationContext context)

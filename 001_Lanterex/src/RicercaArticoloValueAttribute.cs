@@ -11,7 +11,7 @@ namespace Lanterex
             {
                 // Read on each access, so the allowed list follows ValoriAmmessi at validation
                 // time.
-                return ValoriAmmessi.Preferenze.RicercaArticolo.Select(x => (object)x.Value).ToArray();
+                return ValoriAmmessi.Preferenze.RicercaArticolo.Select(x => x.Value).ToArray();
             }
         }
 

@@ -10,7 +10,7 @@ namespace Lanterex
             get
             {
                 // Built from ValoriAmmessi.Preferenze.Sesso each time it is read.
-                return ValoriAmmessi.Preferenze.Sesso.Select(x => (object)x.Value).ToArray();
+                return ValoriAmmessi.Preferenze.Sesso.Select(x => x.Value).ToArray();
             }
         }
 
