@@ -22,7 +22,7 @@ namespace Lanterex
 		{
 			// A null argument is rejected before any settings are resolved or validated.
 			if (computeData == null)
-				throw new ArgumentNullException($"{nameof(computeData)}");
+				throw new ArgumentNullException(nameof(computeData));
 
 			if (settings == null)
 				settings = Configuration.RequestSettings;
