@@ -66,7 +66,7 @@ namespace Lanterex
         }
 
         /// <summary>
-        /// Imports invoice XML as described by the options; the raw content from PrepareResponse is
+        /// Imports invoice XML as described by the options; the token from PrepareResponse is
         /// discarded.
         /// </summary>
         public async Task<Response<FatturaElettronicaImportResult>> XmlImport(FatturaElettronicaImportOptions importOptions, RequestSettings settings = null)
@@ -79,8 +79,7 @@ namespace Lanterex
 
             // Fire request
             HttpResponseMessage httpResponseMessage = await RestClient.Post(new Uri(settings.BaseAddress, $"{Endpoint(settings.CompanyId)}/import"), importOptions, settings.TokenAuthentication);
-            (Response<FatturaElettronicaImportResult> Response, string Content) response = await ResponseHelpers.PrepareResponse<FatturaElettronicaImportResult>(httpResponseMessage);
-            return response.Response;
+            return (await ResponseHelpers.PrepareResponse<FatturaElettronicaImportResult>(httpResponseMessage)).Response;
         }
 
         /// <summary>
@@ -149,8 +148,7 @@ namespace Lanterex
             RequestHelpers.ValidateRequestSettings(settings);
 
             // fileName goes into the URL path as given.
-            TokenAuthentication authentication = settings.TokenAuthentication;
-            HttpResponseMessage httpResponseMessage = await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{Endpoint(settings.CompanyId)}/{fileName}"), authentication, treatAsFile: true);
+            HttpResponseMessage httpResponseMessage = await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{Endpoint(settings.CompanyId)}/{fileName}"), settings.TokenAuthentication, treatAsFile: true);
             return await ResponseHelpers.PrepareResponse(httpResponseMessage);
         }
 

@@ -71,7 +71,7 @@ namespace Lanterex
             {
                 // The HttpResponseMessage object itself is cached, so later hits return that same
                 // instance.
-                var response = await CacheService.GetOrAddAsync(key,
+                return await CacheService.GetOrAddAsync(key,
                     async () =>
                     {
                         HttpResponseMessage result;
@@ -81,7 +81,6 @@ namespace Lanterex
                             result = await RestClient.Get(uri, tokenAuthentication);
                         return result;
                     });
-                return response;
             };
         }
 

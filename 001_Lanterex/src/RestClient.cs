@@ -95,8 +95,7 @@ namespace Lanterex
             if (authentication == null) throw new ArgumentNullException(nameof(authentication));
 
             var request = new HttpRequestMessage(HttpMethod.Head, uri);
-            var response = await PreparedClient(authentication).SendAsync(request);
-            return response;
+            return await PreparedClient(authentication).SendAsync(request);
         }
 
         public static async Task<HttpResponseMessage> Get(Uri uri, IAuthentication authentication)
