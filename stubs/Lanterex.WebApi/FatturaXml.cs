@@ -39,8 +39,8 @@ public static class FatturaXml
 
     public static void Map(RouteGroupBuilder company, Db db)
     {
-        const string X = "fatturaelettronicaxml";
-        company.MapPost($"{X}/export", async (HttpContext c) =>
+        var endpoint = Configuration.Endpoints[typeof(FatturaElettronicaXml)];
+        company.MapPost($"{endpoint}/export", async (HttpContext c) =>
         {
             var cid = Crud.Company(c, db);
             var ids = (await AdminApi.Read<FatturaElettronicaExportOptions>(c)).DocumentoId ?? new List<int>();
@@ -59,7 +59,7 @@ public static class FatturaXml
             return StandIn.Ok(new FatturaElettronicaExportResult { FileName = fileName, Xml = xml, Errori = errors.Count > 0 ? errors : null });
         });
 
-        company.MapPost($"{X}/import", async (HttpContext c) =>
+        company.MapPost($"{endpoint}/import", async (HttpContext c) =>
         {
             var cid = Crud.Company(c, db);
             var options = await AdminApi.Read<FatturaElettronicaImportOptions>(c);
@@ -67,7 +67,7 @@ public static class FatturaXml
             return StandIn.Ok(ImportAll(c, db, cid, pending, _ => options));
         });
 
-        company.MapPost($"{X}/sdi/upload", async (HttpContext c) =>
+        company.MapPost($"{endpoint}/sdi/upload", async (HttpContext c) =>
         {
             var cid = Crud.Company(c, db);
             var result = new FatturaElettronicaUploadResult { Messaggi = new List<string>(), Esito = "OK" };
@@ -90,7 +90,7 @@ public static class FatturaXml
             return StandIn.Ok(result);
         });
 
-        company.MapPost($"{X}/sdi/download", (HttpContext c) =>
+        company.MapPost($"{endpoint}/sdi/download", (HttpContext c) =>
         {
             var cid = Crud.Company(c, db);
             var code = db.All<Preferenze>(cid).FirstOrDefault()?.CodiceDestinatario;
@@ -108,7 +108,7 @@ public static class FatturaXml
                 x => new FatturaElettronicaImportOptions { IdentificativoSdi = received.First(f => f.FileName == x.FileName).IdentificativoSdi, DataConsegnaSdi = DateTime.Now }));
         });
 
-        company.MapPost($"{X}/stylesheet", async (HttpContext c) =>
+        company.MapPost($"{endpoint}/stylesheet", async (HttpContext c) =>
         {
             var cid = Crud.Company(c, db);
             var data = await AdminApi.Read<FatturaElettronicaXmlStyleSheetData>(c);
@@ -121,7 +121,7 @@ public static class FatturaXml
             return Results.Bytes(html.ToArray(), "text/html; charset=utf-8");
         });
 
-        company.MapPost($"{X}/bulk", async (HttpContext c) =>
+        company.MapPost($"{endpoint}/bulk", async (HttpContext c) =>
         {
             var cid = Crud.Company(c, db);
             var file = (await c.Request.ReadFormAsync()).Files.FirstOrDefault() ?? throw new ApiError(400, "A zip file is required");
@@ -134,14 +134,14 @@ public static class FatturaXml
             }
             return StandIn.Ok(names);
         });
-        company.MapGet($"{X}/bulk", (HttpContext c) => Zip(db.All<FatturaElettronicaXml>(Crud.Company(c, db))));
-        company.MapDelete($"{X}/bulk", (HttpContext c) => Clear(c, db, typeof(FatturaElettronicaXml)));
-        company.MapPost($"{X}/archivebyfilename", async (HttpContext c) =>
+        company.MapGet($"{endpoint}/bulk", (HttpContext c) => Zip(db.All<FatturaElettronicaXml>(Crud.Company(c, db))));
+        company.MapDelete($"{endpoint}/bulk", (HttpContext c) => Clear(c, db, typeof(FatturaElettronicaXml)));
+        company.MapPost($"{endpoint}/archivebyfilename", async (HttpContext c) =>
         {
             var names = (await AdminApi.Read<FatturaElettronicaXmlGetAsArchiveByFileNameOptions>(c)).FileNames ?? new List<string>();
             return Zip(db.All<FatturaElettronicaXml>(Crud.Company(c, db)).Where(x => names.Contains(x.FileName)));
         });
-        company.MapPost($"{X}/archivebydaterange", async (HttpContext c) =>
+        company.MapPost($"{endpoint}/archivebydaterange", async (HttpContext c) =>
         {
             var cid = Crud.Company(c, db);
             var o = await AdminApi.Read<FatturaElettronicaXmlGetAsArchiveByDateRangeOptions>(c);
@@ -154,9 +154,9 @@ public static class FatturaXml
                 return date >= o.From.Date && date <= o.To.Date && ours == (o.ClasseDocumento == ClasseDocumento.Clienti);
             }));
         });
-        company.MapGet($"{X}/{{fileName}}", (HttpContext c, string fileName) =>
+        company.MapGet($"{endpoint}/{{fileName}}", (HttpContext c, string fileName) =>
             Results.Bytes(Encoding.UTF8.GetBytes(Find(db, Crud.Company(c, db), null, fileName).Xml), "application/xml"));
-        company.MapGet($"{X}/{{fileName}}/attachments", (HttpContext c, string fileName) =>
+        company.MapGet($"{endpoint}/{{fileName}}/attachments", (HttpContext c, string fileName) =>
             StandIn.Ok(XDocument.Parse(Find(db, Crud.Company(c, db), null, fileName).Xml).Root.Elements("FatturaElettronicaBody").SelectMany(body =>
             {
                 var dg = body.Element("DatiGenerali").Element("DatiGeneraliDocumento");
