@@ -122,7 +122,7 @@ public static class ComputeApi
         var speseEsenti = spese.Where(s => db.Find<CausaleIva>(company, s.CausaleIvaId).Aliquota == 0).Sum(s => s.Importo);
         var baseRitenuta = d.Righe.Where(r => r.RitenutaFiscale).Sum(Net) + (d.RitenutaIncludeCassaPrevidenziale ? cassa : 0);
         var quota = d.QuotaRitenutaSuImponibile == 0 ? 1 : d.QuotaRitenutaSuImponibile / 100;
-        var r = new DocumentoComputeResult
+        var result = new DocumentoComputeResult
         {
             TotaleMerce = merce, TotaleMerceScontata = merceScontata, TotaleSpese = spese.Sum(s => s.Importo), TotaleSpeseEsenti = speseEsenti,
             TotaleSpeseNonEsenti = spese.Sum(s => s.Importo) - speseEsenti, TotaleCassaPrevidenziale = cassa,
@@ -132,10 +132,10 @@ public static class ComputeApi
             TotaleSplitPayment = riepiloghi.Where(x => db.Find<CausaleIva>(company, x.CausaleIvaId).SplitPayment).Sum(x => x.Imposta),
             TotaleAbbuoni = d.AbbuonoImporto, RiepiloghiIva = riepiloghi
         };
-        r.TotaleDocumento = r.TotaleImponibile + r.TotaleImposta;
-        r.BonusFiscaleImporto = Math.Round(r.TotaleDocumento * d.BonusFiscalePercentuale / 100, 2);
-        r.NettoAPagare = r.TotaleDocumento - r.TotaleRitenuta - r.EnasarcoImporto - r.TotaleSplitPayment - r.TotaleAbbuoni - r.BonusFiscaleImporto;
-        return r;
+        result.TotaleDocumento = result.TotaleImponibile + result.TotaleImposta;
+        result.BonusFiscaleImporto = Math.Round(result.TotaleDocumento * d.BonusFiscalePercentuale / 100, 2);
+        result.NettoAPagare = result.TotaleDocumento - result.TotaleRitenuta - result.EnasarcoImporto - result.TotaleSplitPayment - result.TotaleAbbuoni - result.BonusFiscaleImporto;
+        return result;
     }
 
     /// <summary>
