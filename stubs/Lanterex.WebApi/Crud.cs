@@ -39,7 +39,7 @@ public static class Crud
     {
         var company = Company(c, db);
         var entity = Db.Clone(Existing(db, company, type, id));
-        Query.Expand(db, company, entity, c.Request.Query["expand"].Select(e => e));
+        Query.Expand(db, company, entity, c.Request.Query["expand"]);
         return StandIn.Ok(Db.Out(entity));
     }
 
@@ -53,7 +53,7 @@ public static class Crud
         var page = Page(all, query).Select(e =>
         {
             var copy = Db.Clone(db.Find(company, type, ((IEntity)e).Id));
-            Query.Expand(db, company, copy, query["expand"].Select(x => x));
+            Query.Expand(db, company, copy, query["expand"]);
             return Db.Out(copy);
         }).ToList();
         c.Response.Headers["X-Read-Count"] = page.Count.ToString();
