@@ -264,7 +264,7 @@ namespace Lanterex20.Data.PostgreSQL
             var error = ex as PostgresException;
             // SqlState 23505 is PostgreSQL's unique_violation, the only error treated as a
             // conflict.
-            return error != null && error.SqlState == "23505";
+            return error != null && error.SqlState == PostgresErrorCodes.UniqueViolation;
         }
 
         public override int AddCompany(string companyName, string licenseKey, string vatId)
