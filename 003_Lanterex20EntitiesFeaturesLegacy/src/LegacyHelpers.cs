@@ -31,177 +31,177 @@ namespace Lanterex20.Entities.Features.Legacy
             // NotFound rather than throwing.
             switch (feature)
             {
-                case AgentiFeature af:
+                case AgentiFeature:
                     return FeatureTags.Agenti;
-                case AnagraficaFeature af:
+                case AnagraficaFeature:
                     return FeatureTags.Anagrafiche;
-                case AreaGeograficaFeature af:
+                case AreaGeograficaFeature:
                     return FeatureTags.AreeGeografiche;
-                case ArticoloFeature af:
+                case ArticoloFeature:
                     return FeatureTags.Articoli;
-                case AssegniFeature af:
+                case AssegniFeature:
                     return FeatureTags.Assegni;
-                case BancaFeature af:
+                case BancaFeature:
                     return FeatureTags.Banche;
-                case BilancioFeature af:
+                case BilancioFeature:
                     return FeatureTags.Bilanci;
-                case BilancioCeeFeature af:
+                case BilancioCeeFeature:
                     return FeatureTags.BilancioCee;
-                case CapiAreaFeature af:
+                case CapiAreaFeature:
                     return FeatureTags.CapiArea;
-                case CategoriaAnagraficaFeature af:
+                case CategoriaAnagraficaFeature:
                     return FeatureTags.CategorieAnagrafiche;
-                case CategoriaMerceologicaFeature af:
+                case CategoriaMerceologicaFeature:
                     return FeatureTags.CategorieMerceologiche;
-                case CausaleContabileFeature af:
+                case CausaleContabileFeature:
                     return FeatureTags.CausaliContabili;
-                case CausaleDocumentoFeature af:
+                case CausaleDocumentoFeature:
                     return FeatureTags.CausaliDocumento;
-                case CausaleIvaFeature af:
+                case CausaleIvaFeature:
                     return FeatureTags.CausaliIVA;
-                case CausaleMagazzinoFeature af:
+                case CausaleMagazzinoFeature:
                     return FeatureTags.CausaliMagazzino;
-                case CausalePrimaNotaFeature af:
+                case CausalePrimaNotaFeature:
                     return FeatureTags.CausaliPrimaNota;
-                case ChiusureAnnualiFeature af:
+                case ChiusureAnnualiFeature:
                     return FeatureTags.ChiusureAnnuali;
-                case LiquidazioneIvaFeature af:
+                case LiquidazioneIvaFeature:
                     return FeatureTags.ChiusuraIVA;
-                case ClientiFeature af:
+                case ClientiFeature:
                     return FeatureTags.Clienti;
-                case ColoriFeature af:
+                case ColoriFeature:
                     return FeatureTags.Colori;
-                case DdtClientiFeature af:
+                case DdtClientiFeature:
                     return FeatureTags.DDTClienti;
-                case DdtFornitoriFeature af:
+                case DdtFornitoriFeature:
                     return FeatureTags.DDTFornitori;
-                case DistintaRiBaFeature af:
+                case DistintaRiBaFeature:
                     return FeatureTags.DistinteRiBa;
-                case ElaborazioneRegistroIvaFeature af:
+                case ElaborazioneRegistroIvaFeature:
                     return FeatureTags.RegistriIVA_Elaborazione;
-                case ElencoClientiFornitoriFeature af:
+                case ElencoClientiFornitoriFeature:
                     return FeatureTags.ElencoClientiFornitori;
-                case FattureProFormaClientiFeature af:
+                case FattureProFormaClientiFeature:
                     return FeatureTags.FatturaProForma;
-                case FattureAccompagnatorieClientiFeature af:
+                case FattureAccompagnatorieClientiFeature:
                     return FeatureTags.FattAccClienti;
-                case FattureAccompagnatorieFornitoriFeature af:
+                case FattureAccompagnatorieFornitoriFeature:
                     return FeatureTags.FattAccFornitori;
-                case FattureAccontoClientiFeature af:
+                case FattureAccontoClientiFeature:
                     return FeatureTags.FattAccontoClienti;
-                case FattureAccontoFornitoriFeature af:
+                case FattureAccontoFornitoriFeature:
                     return FeatureTags.FatturaAccontoFornitori;
-                case FattureDifferiteClientiFeature af:
+                case FattureDifferiteClientiFeature:
                     return FeatureTags.FattDifClienti;
-                case FattureDifferiteFornitoriFeature af:
+                case FattureDifferiteFornitoriFeature:
                     return FeatureTags.FattDiffFornitori;
-                case FattureProfessionistiClientiFeature af:
+                case FattureProfessionistiClientiFeature:
                     return FeatureTags.FattProfClienti;
-                case FattureProfessionistiFornitoriFeature af:
+                case FattureProfessionistiFornitoriFeature:
                     return FeatureTags.FattProfFornitori;
-                case FornitoriFeature af:
+                case FornitoriFeature:
                     return FeatureTags.Fornitori;
-                case GenerazioneFattureDaDDTFeature af:
+                case GenerazioneFattureDaDDTFeature:
                     return FeatureTags.FatturazioneDDT;
-                case GiacenzeFeature af:
+                case GiacenzeFeature:
                     return FeatureTags.Giacenze;
-                case GiornaleMagazzinoFeature af:
+                case GiornaleMagazzinoFeature:
                     return FeatureTags.GiornaleMagazzino;
-                case GruppoMerceologicoFeature af:
+                case GruppoMerceologicoFeature:
                     return FeatureTags.GruppiMerceologici;
-                case ImportaFeature af:
+                case ImportaFeature:
                     return FeatureTags.Importa;
-                case IndirizziFeature af:
+                case IndirizziFeature:
                     return FeatureTags.Indirizzi;
-                case InventarioFeature af:
+                case InventarioFeature:
                     return FeatureTags.Inventari;
-                case LibroGiornaleFeature af:
+                case LibroGiornaleFeature:
                     return FeatureTags.LibroGiornale;
-                case ListinoClienteFeature af:
+                case ListinoClienteFeature:
                     return FeatureTags.ListiniClienti;
-                case ListinoFornitoreFeature af:
+                case ListinoFornitoreFeature:
                     return FeatureTags.ListiniFornitori;
-                case MagazzinoFeature af:
+                case MagazzinoFeature:
                     return FeatureTags.Magazzini;
-                case MarcaFeature af:
+                case MarcaFeature:
                     return FeatureTags.Marche;
-                case MastrinoFeature af:
+                case MastrinoFeature:
                     return FeatureTags.Mastrini;
-                case ModalitaPagamentoFeature af:
+                case ModalitaPagamentoFeature:
                     return FeatureTags.ModalitàPagamento;
-                case ModelloContabileFeature af:
+                case ModelloContabileFeature:
                     return FeatureTags.ModelliContabili;
-                case ModelliF24Feature af:
+                case ModelliF24Feature:
                     return FeatureTags.ModelliF24;
-                case ModelliFeature af:
+                case ModelliFeature:
                     return FeatureTags.Modelli;
-                case MovimentoMerceFeature af:
+                case MovimentoMerceFeature:
                     return FeatureTags.MovimentiMerce;
-                case NazioneFeature af:
+                case NazioneFeature:
                     return FeatureTags.Nazioni;
-                case NoteCreditoClientiFeature af:
+                case NoteCreditoClientiFeature:
                     return FeatureTags.NoteCreditoClienti;
-                case NoteCreditoFornitoriFeature af:
+                case NoteCreditoFornitoriFeature:
                     return FeatureTags.NoteCreditoFornitori;
-                case NoteDebitoClientiFeature af:
+                case NoteDebitoClientiFeature:
                     return FeatureTags.NoteDebitoClienti;
-                case NoteDebitoFornitoriFeature af:
+                case NoteDebitoFornitoriFeature:
                     return FeatureTags.NoteDebitoFornitori;
-                case OrdiniClientiFeature af:
+                case OrdiniClientiFeature:
                     return FeatureTags.OrdiniClienti;
-                case OrdiniFornitoriFeature af:
+                case OrdiniFornitoriFeature:
                     return FeatureTags.OrdiniFornitori;
-                case TerminePagamentoFeature af:
+                case TerminePagamentoFeature:
                     return FeatureTags.Pagamenti;
-                case PartitaFeature af:
+                case PartitaFeature:
                     return FeatureTags.Partite;
-                case ContiFeature af:
+                case ContiFeature:
                     return FeatureTags.Conti;
-                case PreferenzeFeature af:
+                case PreferenzeFeature:
                     return FeatureTags.Preferenze;
-                case PrestazioneFeature af:
+                case PrestazioneFeature:
                     return FeatureTags.Prestazioni;
-                case PreventiviClientiFeature af:
+                case PreventiviClientiFeature:
                     return FeatureTags.PreventiviClienti;
-                case PreventiviFornitoriFeature af:
+                case PreventiviFornitoriFeature:
                     return FeatureTags.PreventiviFornitori;
-                case PrezziAcquistoFeature af:
+                case PrezziAcquistoFeature:
                     return FeatureTags.PrezziAcquisto;
-                case PrezziVenditaFeature af:
+                case PrezziVenditaFeature:
                     return FeatureTags.PrezziVendita;
-                case PrimaNotaFeature af:
+                case PrimaNotaFeature:
                     return FeatureTags.PrimaNota;
-                case ProduttoreFeature af:
+                case ProduttoreFeature:
                     return FeatureTags.Produttori;
-                case RegistrazioneContabileFeature af:
+                case RegistrazioneContabileFeature:
                     return FeatureTags.RegistrazioniContabili;
-                case RegistroIvaFeature af:
+                case RegistroIvaFeature:
                     return FeatureTags.RegistriIva;
-                case RepartiFeature af:
+                case RepartiFeature:
                     return FeatureTags.Reparti;
-                case ResiClientiFeature af:
+                case ResiClientiFeature:
                     return FeatureTags.ResoCliente;
-                case RicevuteFiscaliClientiFeature af:
+                case RicevuteFiscaliClientiFeature:
                     return FeatureTags.FattRicFisClienti;
-                case ScadenzaFeature af:
+                case ScadenzaFeature:
                     return FeatureTags.Scadenze;
-                case ScontriniFeature af:
+                case ScontriniFeature:
                     return FeatureTags.Scontrini;
-                case SpesaFeature af:
+                case SpesaFeature:
                     return FeatureTags.Spese;
-                case SpesometroFeature af:
+                case SpesometroFeature:
                     return FeatureTags.Spesometro;
-                case StampaFeature af:
+                case StampaFeature:
                     return FeatureTags.Stampe;
-                case StatisticheFeature af:
+                case StatisticheFeature:
                     return FeatureTags.Statistiche;
-                case TagliaFeature af:
+                case TagliaFeature:
                     return FeatureTags.Taglie;
-                case UtentiFeature af:
+                case UtentiFeature:
                     return FeatureTags.Utenti;
-                case ValutaFeature af:
+                case ValutaFeature:
                     return FeatureTags.Valute;
-                case VettoriFeature af:
+                case VettoriFeature:
                     return FeatureTags.Vettori;
                 // Any feature class without a case here, such as one added later, gets NotFound.
                 default:
@@ -228,165 +228,165 @@ namespace Lanterex20.Entities.Features.Legacy
             // without a case here (none of those in Features), throws ArgumentOutOfRangeException.
             switch (feature)
             {
-                case AnagraficaFeature af:
+                case AnagraficaFeature:
                     return ApplicationFolders.Tabelle;
-                case AreaGeograficaFeature af:
+                case AreaGeograficaFeature:
                     return ApplicationFolders.Tabelle;
-                case ArticoloFeature af:
+                case ArticoloFeature:
                     return ApplicationFolders.Tabelle;
-                case AssegniFeature af:
+                case AssegniFeature:
                     return ApplicationFolders.Contabilità;
-                case BancaFeature af:
+                case BancaFeature:
                     return ApplicationFolders.Contabilità;
-                case BilancioFeature af:
+                case BilancioFeature:
                     return ApplicationFolders.Contabilità;
-                case BilancioCeeFeature af:
+                case BilancioCeeFeature:
                     return ApplicationFolders.Contabilità;
-                case CategoriaAnagraficaFeature af:
+                case CategoriaAnagraficaFeature:
                     return ApplicationFolders.Tabelle;
-                case CategoriaMerceologicaFeature af:
+                case CategoriaMerceologicaFeature:
                     return ApplicationFolders.Tabelle;
-                case CausaleContabileFeature af:
+                case CausaleContabileFeature:
                     return ApplicationFolders.Tabelle;
-                case CausaleDocumentoFeature af:
+                case CausaleDocumentoFeature:
                     return ApplicationFolders.Tabelle;
-                case CausaleIvaFeature af:
+                case CausaleIvaFeature:
                     return ApplicationFolders.Tabelle;
-                case CausaleMagazzinoFeature af:
+                case CausaleMagazzinoFeature:
                     return ApplicationFolders.Tabelle;
-                case CausalePrimaNotaFeature af:
+                case CausalePrimaNotaFeature:
                     return ApplicationFolders.Contabilità;
-                case ChiusureAnnualiFeature af:
+                case ChiusureAnnualiFeature:
                     return ApplicationFolders.Contabilità;
-                case LiquidazioneIvaFeature af:
+                case LiquidazioneIvaFeature:
                     return ApplicationFolders.Contabilità;
-                case ColoriFeature af:
+                case ColoriFeature:
                     return ApplicationFolders.Tabelle;
-                case DdtClientiFeature af:
+                case DdtClientiFeature:
                     return ApplicationFolders.Vendite;
-                case DdtFornitoriFeature af:
+                case DdtFornitoriFeature:
                     return ApplicationFolders.Acquisti;
-                case DistintaRiBaFeature af:
+                case DistintaRiBaFeature:
                     return ApplicationFolders.Contabilità;
-                case ElaborazioneRegistroIvaFeature af:
+                case ElaborazioneRegistroIvaFeature:
                     return ApplicationFolders.Contabilità;
-                case ElencoClientiFornitoriFeature af:
+                case ElencoClientiFornitoriFeature:
                     return ApplicationFolders.Contabilità;
-                case FattureProFormaClientiFeature af:
+                case FattureProFormaClientiFeature:
                     return ApplicationFolders.Vendite;
-                case FattureAccompagnatorieClientiFeature af:
+                case FattureAccompagnatorieClientiFeature:
                     return ApplicationFolders.Vendite;
-                case FattureAccompagnatorieFornitoriFeature af:
+                case FattureAccompagnatorieFornitoriFeature:
                     return ApplicationFolders.Acquisti;
-                case FattureAccontoClientiFeature af:
+                case FattureAccontoClientiFeature:
                     return ApplicationFolders.Vendite;
-                case FattureAccontoFornitoriFeature af:
+                case FattureAccontoFornitoriFeature:
                     return ApplicationFolders.Acquisti;
-                case FattureDifferiteClientiFeature af:
+                case FattureDifferiteClientiFeature:
                     return ApplicationFolders.Vendite;
-                case FattureDifferiteFornitoriFeature af:
+                case FattureDifferiteFornitoriFeature:
                     return ApplicationFolders.Acquisti;
-                case FattureProfessionistiClientiFeature af:
+                case FattureProfessionistiClientiFeature:
                     return ApplicationFolders.Vendite;
-                case FattureProfessionistiFornitoriFeature af:
+                case FattureProfessionistiFornitoriFeature:
                     return ApplicationFolders.Acquisti;
-                case GenerazioneFattureDaDDTFeature af:
+                case GenerazioneFattureDaDDTFeature:
                     return ApplicationFolders.Vendite;
-                case GiacenzeFeature af:
+                case GiacenzeFeature:
                     return ApplicationFolders.Magazzino;
-                case GiornaleMagazzinoFeature af:
+                case GiornaleMagazzinoFeature:
                     return ApplicationFolders.Magazzino;
-                case GruppoMerceologicoFeature af:
+                case GruppoMerceologicoFeature:
                     return ApplicationFolders.Tabelle;
-                case ImportaFeature af:
+                case ImportaFeature:
                     return ApplicationFolders.Servizi;
-                case InventarioFeature af:
+                case InventarioFeature:
                     return ApplicationFolders.Magazzino;
-                case LibroGiornaleFeature af:
+                case LibroGiornaleFeature:
                     return ApplicationFolders.Contabilità;
-                case ListinoClienteFeature af:
+                case ListinoClienteFeature:
                     return ApplicationFolders.Vendite;
-                case ListinoFornitoreFeature af:
+                case ListinoFornitoreFeature:
                     return ApplicationFolders.Acquisti;
-                case MagazzinoFeature af:
+                case MagazzinoFeature:
                     return ApplicationFolders.Tabelle;
-                case MarcaFeature af:
+                case MarcaFeature:
                     return ApplicationFolders.Tabelle;
-                case MastrinoFeature af:
+                case MastrinoFeature:
                     return ApplicationFolders.Contabilità;
-                case ModalitaPagamentoFeature af:
+                case ModalitaPagamentoFeature:
                     return ApplicationFolders.Tabelle;
-                case ModelloContabileFeature af:
+                case ModelloContabileFeature:
                     return ApplicationFolders.Tabelle;
-                case ModelliF24Feature af:
+                case ModelliF24Feature:
                     return ApplicationFolders.Contabilità;
-                case ModelliFeature af:
+                case ModelliFeature:
                     return ApplicationFolders.Tabelle;
-                case MovimentoMerceFeature af:
+                case MovimentoMerceFeature:
                     return ApplicationFolders.Magazzino;
-                case NazioneFeature af:
+                case NazioneFeature:
                     return ApplicationFolders.Tabelle;
-                case NoteCreditoClientiFeature af:
+                case NoteCreditoClientiFeature:
                     return ApplicationFolders.Vendite;
-                case NoteCreditoFornitoriFeature af:
+                case NoteCreditoFornitoriFeature:
                     return ApplicationFolders.Acquisti;
-                case NoteDebitoClientiFeature af:
+                case NoteDebitoClientiFeature:
                     return ApplicationFolders.Vendite;
-                case NoteDebitoFornitoriFeature af:
+                case NoteDebitoFornitoriFeature:
                     return ApplicationFolders.Acquisti;
-                case OrdiniClientiFeature af:
+                case OrdiniClientiFeature:
                     return ApplicationFolders.Vendite;
-                case OrdiniFornitoriFeature af:
+                case OrdiniFornitoriFeature:
                     return ApplicationFolders.Acquisti;
-                case TerminePagamentoFeature af:
+                case TerminePagamentoFeature:
                     return ApplicationFolders.Tabelle;
-                case PartitaFeature af:
+                case PartitaFeature:
                     return ApplicationFolders.Contabilità;
-                case ContiFeature af:
+                case ContiFeature:
                     return ApplicationFolders.Contabilità;
-                case PreferenzeFeature af:
+                case PreferenzeFeature:
                     return ApplicationFolders.Servizi;
-                case PrestazioneFeature af:
+                case PrestazioneFeature:
                     return ApplicationFolders.Tabelle;
-                case PreventiviClientiFeature af:
+                case PreventiviClientiFeature:
                     return ApplicationFolders.Vendite;
-                case PreventiviFornitoriFeature af:
+                case PreventiviFornitoriFeature:
                     return ApplicationFolders.Acquisti;
-                case PrezziAcquistoFeature af:
+                case PrezziAcquistoFeature:
                     return ApplicationFolders.Acquisti;
-                case PrezziVenditaFeature af:
+                case PrezziVenditaFeature:
                     return ApplicationFolders.Vendite;
-                case PrimaNotaFeature af:
+                case PrimaNotaFeature:
                     return ApplicationFolders.Contabilità;
-                case ProduttoreFeature af:
+                case ProduttoreFeature:
                     return ApplicationFolders.Tabelle;
-                case RegistrazioneContabileFeature af:
+                case RegistrazioneContabileFeature:
                     return ApplicationFolders.Contabilità;
-                case RegistroIvaFeature af:
+                case RegistroIvaFeature:
                     return ApplicationFolders.Tabelle;
-                case RepartiFeature af:
+                case RepartiFeature:
                     return ApplicationFolders.Tabelle;
-                case ResiClientiFeature af:
+                case ResiClientiFeature:
                     return ApplicationFolders.Vendite;
-                case RicevuteFiscaliClientiFeature af:
+                case RicevuteFiscaliClientiFeature:
                     return ApplicationFolders.Vendite;
-                case ScadenzaFeature af:
+                case ScadenzaFeature:
                     return ApplicationFolders.Contabilità;
-                case ScontriniFeature af:
+                case ScontriniFeature:
                     return ApplicationFolders.Vendite;
-                case SpesaFeature af:
+                case SpesaFeature:
                     return ApplicationFolders.Tabelle;
-                case SpesometroFeature af:
+                case SpesometroFeature:
                     return ApplicationFolders.Contabilità;
-                case StampaFeature af:
+                case StampaFeature:
                     return ApplicationFolders.Servizi;
-                case StatisticheFeature af:
+                case StatisticheFeature:
                     return ApplicationFolders.Servizi;
-                case TagliaFeature af:
+                case TagliaFeature:
                     return ApplicationFolders.Tabelle;
-                case UtentiFeature af:
+                case UtentiFeature:
                     return ApplicationFolders.Servizi;
-                case ValutaFeature af:
+                case ValutaFeature:
                     return ApplicationFolders.Tabelle;
                 default:
                     throw new ArgumentOutOfRangeException();
@@ -402,7 +402,7 @@ namespace Lanterex20.Entities.Features.Legacy
             // default and gets User.
             switch (feature)
             {
-                case UtentiFeature af:
+                case UtentiFeature:
                     return UserLevels.Admin;
                 default:
                     return UserLevels.User;
@@ -417,15 +417,15 @@ namespace Lanterex20.Entities.Features.Legacy
             // Five features have their own image index. All others, and null, share index 8.
             switch (feature)
             {
-                case PreferenzeFeature af:
+                case PreferenzeFeature:
                     return 39;
-                case ScadenzaFeature af:
+                case ScadenzaFeature:
                     return 38;
-                case UtentiFeature af:
+                case UtentiFeature:
                     return 37;
-                case StampaFeature af:
+                case StampaFeature:
                     return 36;
-                case StatisticheFeature af:
+                case StatisticheFeature:
                     return 35;
                 default:
                     return 8;
@@ -441,31 +441,31 @@ namespace Lanterex20.Entities.Features.Legacy
             // new lookup table that should share the mode of these needs its own case.
             switch (feature)
             {
-                case AreaGeograficaFeature af:
+                case AreaGeograficaFeature:
                     return 1;
-                case CausaleDocumentoFeature af:
+                case CausaleDocumentoFeature:
                     return 1;
-                case CategoriaAnagraficaFeature af:
+                case CategoriaAnagraficaFeature:
                     return 1;
-                case NazioneFeature af:
+                case NazioneFeature:
                     return 1;
-                case ModalitaPagamentoFeature af:
+                case ModalitaPagamentoFeature:
                     return 1;
-                case ValutaFeature af:
+                case ValutaFeature:
                     return 1;
-                case RepartiFeature af:
+                case RepartiFeature:
                     return 1;
-                case CategoriaMerceologicaFeature af:
+                case CategoriaMerceologicaFeature:
                     return 1;
-                case GruppoMerceologicoFeature af:
+                case GruppoMerceologicoFeature:
                     return 1;
-                case MarcaFeature af:
+                case MarcaFeature:
                     return 1;
-                case ModelliFeature af:
+                case ModelliFeature:
                     return 1;
-                case CausaleMagazzinoFeature af:
+                case CausaleMagazzinoFeature:
                     return 1;
-                case ModelloContabileFeature af:
+                case ModelloContabileFeature:
                     return 1;
                 default:
                     return 0;
@@ -482,47 +482,47 @@ namespace Lanterex20.Entities.Features.Legacy
             // shortcut.
             switch (feature)
             {
-                case AnagraficaFeature af:
+                case AnagraficaFeature:
                     return 131143;
-                case ArticoloFeature af:
+                case ArticoloFeature:
                     return 131156;
-                case OrdiniClientiFeature af:
+                case OrdiniClientiFeature:
                     return 131120;
-                case PreventiviClientiFeature af:
+                case PreventiviClientiFeature:
                     return 131141;
-                case DdtClientiFeature af:
+                case DdtClientiFeature:
                     return 131140;
-                case FattureAccompagnatorieClientiFeature af:
+                case FattureAccompagnatorieClientiFeature:
                     return 131137;
-                case FattureDifferiteClientiFeature af:
+                case FattureDifferiteClientiFeature:
                     return 131142;
-                case FattureProFormaClientiFeature af:
+                case FattureProFormaClientiFeature:
                     return 131152;
-                case NoteCreditoClientiFeature af:
+                case NoteCreditoClientiFeature:
                     return 131150;
-                case RicevuteFiscaliClientiFeature af:
+                case RicevuteFiscaliClientiFeature:
                     return 131145;
-                case ListinoClienteFeature af:
+                case ListinoClienteFeature:
                     return 131148;
-                case DdtFornitoriFeature af:
+                case DdtFornitoriFeature:
                     return 196676;
-                case FattureAccompagnatorieFornitoriFeature af:
+                case FattureAccompagnatorieFornitoriFeature:
                     return 196673;
-                case FattureDifferiteFornitoriFeature af:
+                case FattureDifferiteFornitoriFeature:
                     return 196678;
-                case NoteCreditoFornitoriFeature af:
+                case NoteCreditoFornitoriFeature:
                     return 196686;
-                case OrdiniFornitoriFeature af:
+                case OrdiniFornitoriFeature:
                     return 196687;
-                case ListinoFornitoreFeature af:
+                case ListinoFornitoreFeature:
                     return 196684;
-                case ScadenzaFeature af:
+                case ScadenzaFeature:
                     return 131155;
-                case RegistrazioneContabileFeature af:
+                case RegistrazioneContabileFeature:
                     return 131154;
-                case MastrinoFeature af:
+                case MastrinoFeature:
                     return 131149;
-                case PrimaNotaFeature af:
+                case PrimaNotaFeature:
                     return 196688;
                 default:
                     return 0;
