@@ -14,7 +14,7 @@ Public Class Modificare
 
   '-----------------------------------------------------------------------------------------------------	
   'Riempimento della lista degli articoli
-  Private Sub btnOpen_Click(sender As Object, e As EventArgs) Handles btnLoad.Click
+  Private Sub btnLoad_Click(sender As Object, e As EventArgs) Handles btnLoad.Click
     'Carica la lista degli articoli
     Cursor.Current = Cursors.WaitCursor
     If m_articoli Is Nothing Then
