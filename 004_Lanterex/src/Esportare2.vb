@@ -97,7 +97,7 @@ Public Class Esportare2
             For Each column In dataSource.Table.Columns
 
                 'Due condizioni determinano il skipping o meno di un campo dall'export:
-                If CBool(Not column.ColumnName.StartsWith("Id") OrElse column.ColumnName.StartsWith("Id") AndAlso Not ignoreIdFields) AndAlso
+                If (Not column.ColumnName.StartsWith("Id") OrElse column.ColumnName.StartsWith("Id") AndAlso Not ignoreIdFields) AndAlso
                    Not (column.ColumnName = "TimeStamp") Then
                     FieldsList.Add(column.ColumnName)
                     FieldsGroup.Append(column.ColumnName & splitter)
