@@ -42,7 +42,7 @@ Public Class Importare1
         Dim delimiter As Char = ","c
 
         'Legge le linee del file di input:
-        Dim lines As String()
+        Dim fields As String()
         Dim code As String
         Dim row As DataRowView
         Dim position As Integer
@@ -52,10 +52,10 @@ Public Class Importare1
             While reader.Peek <> -1
 
                 'Effettua lo split della linea letta:
-                lines = reader.ReadLine.Split(delimiter)
+                fields = reader.ReadLine.Split(delimiter)
                 ' Field 0 is Codice and field 1 is Nome. Further fields are ignored, and a line
-                ' without a comma fails on lines(1).
-                code = lines(0)
+                ' without a comma fails on fields(1).
+                code = fields(0)
 
                 'Individua l'articolo da aggiornare (se presente):
                 position = m_articoli.Find(code)
@@ -73,8 +73,8 @@ Public Class Importare1
 
                 'Aggiorna i campi dell'articolo:
                 row.BeginEdit()
-                row("Codice") = lines(0)
-                row("Nome") = lines(1)
+                row("Codice") = fields(0)
+                row("Nome") = fields(1)
                 ' Stored as a short date string in the current culture. Only a new article gets
                 ' them: an existing one keeps its date and units.
                 If position = -1 Then
