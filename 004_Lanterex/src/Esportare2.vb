@@ -108,14 +108,14 @@ Public Class Esportare2
 
             'Scriviamo le linee di dati
             Dim recordView As DataRowView
-            Dim index As String
+            Dim fieldName As String
             ' Enumerating the DataView follows its filter and sort, not the raw table.
             For Each recordView In dataSource
 
                 'Concateniamo la linea dei dati:
                 FieldsGroup = New Text.StringBuilder
-                For Each index In FieldsList
-                    FieldsGroup.Append(Campo(recordView(index).ToString, splitter) & splitter)
+                For Each fieldName In FieldsList
+                    FieldsGroup.Append(Campo(recordView(fieldName).ToString, splitter) & splitter)
                 Next
                 ' Only the last separator goes, so with "," the values A, empty, empty give "A,,",
                 ' as many fields as the header.
