@@ -1,7 +1,7 @@
 Imports Lanterex20.Data.Core
 Public Class DataBinding2
 
-    Private m_Tag As DataKeys?
+    Private m_dataKey As DataKeys?
 
     Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
         listTabelle.Items.Clear()
@@ -18,19 +18,19 @@ Public Class DataBinding2
     Private Sub listTabelle_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles listTabelle.SelectedIndexChanged
         If listTabelle.SelectedItems.Count > 0 Then
             Cursor.Current = Cursors.WaitCursor
-            m_Tag = CType(listTabelle.SelectedItems(0).Tag, DataKeys)
-            Dim Dati As Data.DataView = MainForm.DataProvider.GetData(m_Tag)
+            m_dataKey = CType(listTabelle.SelectedItems(0).Tag, DataKeys)
+            Dim Dati As Data.DataView = MainForm.DataProvider.GetData(m_dataKey)
             DataGridView1.DataSource = Dati
             Cursor.Current = Cursors.Default
         Else
             ' No table is chosen, so btnUpdate saves none.
-            m_Tag = Nothing
+            m_dataKey = Nothing
         End If
     End Sub
 
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
         ' Sends the key of the table selected in the list, if any.
-        If m_Tag.HasValue Then MainForm.DataProvider.UpdateCompany(m_Tag.Value, False)
+        If m_dataKey.HasValue Then MainForm.DataProvider.UpdateCompany(m_dataKey.Value, False)
         MainForm.DataProvider.Refetch()
     End Sub
 
