@@ -19,8 +19,7 @@ Public Class DataBinding2
         If listTabelle.SelectedItems.Count > 0 Then
             Cursor.Current = Cursors.WaitCursor
             m_dataKey = CType(listTabelle.SelectedItems(0).Tag, DataKeys)
-            Dim Dati As Data.DataView = MainForm.DataProvider.GetData(m_dataKey)
-            DataGridView1.DataSource = Dati
+            DataGridView1.DataSource = MainForm.DataProvider.GetData(m_dataKey)
             Cursor.Current = Cursors.Default
         Else
             ' No table is chosen, so btnUpdate saves none.
