@@ -37,7 +37,7 @@ namespace Lanterex
 
 			// Only the first item of the tuple returned by PrepareResponse is passed back to the
 			// caller.
-			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(Configuration.AdminServiceBaseAddress(), $"{RequestHelpers.AdminEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(Configuration.AdminServiceBaseAddress(), $"{RequestHelpers.AdminEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Response;
 		}
 
 		/// <summary>
@@ -63,7 +63,7 @@ namespace Lanterex
 			if (options != null)
 				query = $"?{options.ToQueryString()}";
 
-			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(Configuration.AdminServiceBaseAddress(), RequestHelpers.AdminEntryPoint + "/" + Configuration.Endpoints[typeof(T)] + query), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(Configuration.AdminServiceBaseAddress(), RequestHelpers.AdminEntryPoint + "/" + Configuration.Endpoints[typeof(T)] + query), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Response;
 		}
 
 		/// <summary>
@@ -81,7 +81,7 @@ namespace Lanterex
 			
 			// Unlike the company delete, this uses the admin base address and has no company id in
 			// the path.
-			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Delete(new Uri(Configuration.AdminServiceBaseAddress(), $"{RequestHelpers.AdminEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}"), settings.TokenAuthentication)).ConfigureAwait(false)).Item1;
+			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Delete(new Uri(Configuration.AdminServiceBaseAddress(), $"{RequestHelpers.AdminEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}"), settings.TokenAuthentication)).ConfigureAwait(false)).Response;
 
 			// if the request was successful, remove entries from the cache
 			if (r.IsSuccess)
@@ -109,7 +109,7 @@ namespace Lanterex
 				throw new ArgumentNullException(nameof(instance));
 
 			// The instance is the request body; any Id it holds is not part of the URL for an add.
-			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Post(new Uri(Configuration.AdminServiceBaseAddress(), RequestHelpers.AdminEntryPoint + "/" + Configuration.Endpoints[typeof(T)]), instance, settings.TokenAuthentication)).ConfigureAwait(false)).Item1;
+			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Post(new Uri(Configuration.AdminServiceBaseAddress(), RequestHelpers.AdminEntryPoint + "/" + Configuration.Endpoints[typeof(T)]), instance, settings.TokenAuthentication)).ConfigureAwait(false)).Response;
 
 			// if the request was successful, remove entries from the cache
 			if (r.IsSuccess)
@@ -136,7 +136,7 @@ namespace Lanterex
 
 			// The target id is read from the instance itself, so an instance without its Id set is
 			// sent to the wrong resource.
-			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Put(new Uri(Configuration.AdminServiceBaseAddress(), $"{RequestHelpers.AdminEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{instance.Id}"), instance, settings.TokenAuthentication)).ConfigureAwait(false)).Item1;
+			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Put(new Uri(Configuration.AdminServiceBaseAddress(), $"{RequestHelpers.AdminEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{instance.Id}"), instance, settings.TokenAuthentication)).ConfigureAwait(false)).Response;
 
 			// if the request was successful, remove entries from the cache
 			if (r.IsSuccess)

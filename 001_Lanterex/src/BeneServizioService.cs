@@ -33,7 +33,7 @@ namespace Lanterex
 			// not cleared afterwards.
 			var url = new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(BeneServizio)]}/compute");
 
-			return (await ResponseHelpers.PrepareResponse<BeneServizioComputeResult>(await RestClient.Post(url, computeData, settings.TokenAuthentication)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<BeneServizioComputeResult>(await RestClient.Post(url, computeData, settings.TokenAuthentication)).ConfigureAwait(false)).Response;
 		}
 
 		/// <summary>

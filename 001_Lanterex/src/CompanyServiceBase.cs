@@ -33,7 +33,7 @@ namespace Lanterex
 
 			// Failed deletes leave the cache alone; only a successful response triggers the prefix
 			// removal below.
-			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Delete(url, settings.TokenAuthentication)).ConfigureAwait(false)).Item1;
+			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Delete(url, settings.TokenAuthentication)).ConfigureAwait(false)).Response;
 
 			// if the request was successful, remove entries from the cache
 			if (r.IsSuccess)
@@ -64,7 +64,7 @@ namespace Lanterex
 
 			var ta = settings.TokenAuthentication;
 			// The token captured before the call is reused after it for cache removal.
-			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Post(url, instance, ta)).ConfigureAwait(false)).Item1;
+			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Post(url, instance, ta)).ConfigureAwait(false)).Response;
 
 			// if the request was successful, remove entries from the cache
 			if (r.IsSuccess)
@@ -93,7 +93,7 @@ namespace Lanterex
 			// it as a query string.
 			var url = new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}/{instance.Id}{(settings.ValidationOverride ? "?validationoverride=true" : "")}");
 
-			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Put(url, instance, settings.TokenAuthentication)).ConfigureAwait(false)).Item1;
+			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Put(url, instance, settings.TokenAuthentication)).ConfigureAwait(false)).Response;
 
 			// if the request was successful, remove entries from the cache
 			if (r.IsSuccess)
@@ -120,7 +120,7 @@ namespace Lanterex
 
 			// This always goes straight to the client rather than through the cached GET helper,
 			// so each call returns a fresh template.
-			return (await ResponseHelpers.PrepareResponse<T>(await RestClient.Get(url, settings.TokenAuthentication)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<T>(await RestClient.Get(url, settings.TokenAuthentication)).ConfigureAwait(false)).Response;
 		}
 	}
 }

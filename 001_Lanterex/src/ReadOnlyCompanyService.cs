@@ -37,7 +37,7 @@ namespace Lanterex
 				query = $"?{options.ToQueryString()}";
 
 			// The refresh flag is passed on so the caller can bypass a cached copy of this entity.
-			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}/{id}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}/{id}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Response;
 		}
 
 		/// <summary>
@@ -61,7 +61,7 @@ namespace Lanterex
 			if (options != null)
 				query = $"?{options.ToQueryString()}";
 
-			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Response;
 		}
 
 		/// <summary>
@@ -87,7 +87,7 @@ namespace Lanterex
 			var query = $"?{options.ToQueryString()}";
 
 			// The distinct path segment comes after the entity endpoint and before the query.
-			return (await ResponseHelpers.PrepareResponse<List<DistinctPropertyGroup>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}/distinct{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<List<DistinctPropertyGroup>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{settings.CompanyId}/{Configuration.Endpoints[typeof(T)]}/distinct{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Response;
 		}
 	}
 }

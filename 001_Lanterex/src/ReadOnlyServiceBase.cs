@@ -38,7 +38,7 @@ namespace Lanterex
 
 			// The path is the entry point, then the entity endpoint, then the id, with no company
 			// segment.
-			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<T>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}{query}"), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Response;
 		}
 
 		/// <summary>
@@ -61,7 +61,7 @@ namespace Lanterex
 				query = $"?{options.ToQueryString()}";
 
 			// Same shape as the Get URL without the id, followed by any paging or sorting query.
-			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, RequestHelpers.CustomerEntryPoint + "/" + Configuration.Endpoints[typeof(T)] + query), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Item1;
+			return (await ResponseHelpers.PrepareResponse<List<T>>(await RequestHelpers.PerformGetRequest(new Uri(settings.BaseAddress, RequestHelpers.CustomerEntryPoint + "/" + Configuration.Endpoints[typeof(T)] + query), settings.TokenAuthentication, refresh)).ConfigureAwait(false)).Response;
 		}
 	}
 }

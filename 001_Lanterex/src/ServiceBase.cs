@@ -27,7 +27,7 @@ namespace Lanterex
 			
 			// Entities of this base are not company scoped, so the path holds only the entry
 			// point, the endpoint and the id.
-			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Delete(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}"), settings.TokenAuthentication)).ConfigureAwait(false)).Item1;
+			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Delete(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{id}"), settings.TokenAuthentication)).ConfigureAwait(false)).Response;
 
 			// if the request was successful, remove entries from the cache
 			if (r.IsSuccess)
@@ -53,7 +53,7 @@ namespace Lanterex
 				throw new ArgumentNullException(nameof(instance));
 
 			// The instance is posted as the request body to the collection endpoint.
-			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Post(new Uri(settings.BaseAddress, RequestHelpers.CustomerEntryPoint + "/" + Configuration.Endpoints[typeof(T)]), instance, settings.TokenAuthentication)).ConfigureAwait(false)).Item1;
+			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Post(new Uri(settings.BaseAddress, RequestHelpers.CustomerEntryPoint + "/" + Configuration.Endpoints[typeof(T)]), instance, settings.TokenAuthentication)).ConfigureAwait(false)).Response;
 
 			// if the request was successful, remove entries from the cache
 			if (r.IsSuccess)
@@ -81,7 +81,7 @@ namespace Lanterex
 			RequestHelpers.ValidateRequestSettings(settings);
 			
 			// The resource id is taken from the instance's Id property.
-			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Put(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{instance.Id}"), instance, settings.TokenAuthentication)).ConfigureAwait(false)).Item1;
+			var r = (await ResponseHelpers.PrepareResponse<T>(await RestClient.Put(new Uri(settings.BaseAddress, $"{RequestHelpers.CustomerEntryPoint}/{Configuration.Endpoints[typeof(T)]}/{instance.Id}"), instance, settings.TokenAuthentication)).ConfigureAwait(false)).Response;
 
 			// if the request was successful, remove entries from the cache
 			if (r.IsSuccess)
